@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using System.Xml;
 using ZALDETIA.AV6010.LightCurtainInstallWizard;
-using WizardCtrl;
 
 namespace ZALDETIA.AV6010.InstallApp
 {
