@@ -787,6 +787,7 @@ namespace ZALDETIA.AV6010.InstallApp
             m_hTunnel.DoesTunnelCameraFSMFaultExist();
 
             // add all the possible wizard buttons
+            m_arrPanelButtonControls.AddNewButton(m_hTunnel, "Tunnel", new EventHandler(m_hTunnel.AutoCalibrationWizardHandler));
             if (m_hTunnel.getConveyor.IsADimensioningTunnel == true)
             {
                 m_arrPanelButtonControls.AddNewButton(m_hTunnel, "Package Dimensions", new EventHandler(m_hTunnel.DimensioningWizardHandler));

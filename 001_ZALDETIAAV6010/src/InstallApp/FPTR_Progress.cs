@@ -1,10 +1,8 @@
-using ZALDETIA.AV6010.AV6010Core;
-
 namespace ZALDETIA.AV6010.InstallApp
 {
     /// <summary>
     /// Progress callback for camera pose computation; the percentage and message describe the step
-    /// reached by the ComputeCameraPose passed in.
+    /// reached by the ComputeCameraPose whose GCHandle is passed in.
     /// </summary>
-    public delegate void FPTR_Progress(ComputeCameraPose hComputeCameraPose, int nPercentComplete, string strProgressMsg);
+    public delegate void FPTR_Progress(IntPtr hComputeCameraPose, int nPercentComplete, string strProgressMsg);
 }

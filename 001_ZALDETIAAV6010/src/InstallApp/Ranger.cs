@@ -6,7 +6,6 @@ using System.Net.Sockets;
 using System.Threading;
 using ZALDETIA.AIN.Ralsavio;
 using ZALDETIA.AV6010.RangerInstallWizard;
-using ZALDETIA.AV6010.Exceptions;
 
 namespace ZALDETIA.AV6010.InstallApp
 {
@@ -146,6 +145,9 @@ namespace ZALDETIA.AV6010.InstallApp
 				uCondition = Condition;
             }
         }
+
+        [Flags]
+        public enum eFocusDataCondition : uint { kFocusDataConditionEncoderTrigger = 0x1 }
 
 
         AutoResetEvent m_hExitFocusDataRxThread = new AutoResetEvent(false);

@@ -39,6 +39,11 @@ namespace ZALDETIA.AV6010.InstallApp
 
         protected override void OnCreateSplashScreen()
         {
+            // The base class keeps the splash up at least MinimumSplashScreenDisplayTime after it
+            // is shown, then closes it once the main form has loaded.
+            SplashScreen splash = new SplashScreen(3000);
+            this.MinimumSplashScreenDisplayTime = splash.MinSplashTimeInMSec;
+            this.SplashScreen = splash;
             base.OnCreateSplashScreen();
         }
     }

@@ -19,6 +19,8 @@ public class SplashScreen : System.Windows.Forms.Form
 	/// </summary>
 	private int m_nMinSplashScreenDisplayTimeInMSec = 6000;
 
+	public int MinSplashTimeInMSec { get { return m_nMinSplashScreenDisplayTimeInMSec; } }
+
 	public SplashScreen(int minSplashTimeInMSec)
 	{
 		m_nMinSplashScreenDisplayTimeInMSec = minSplashTimeInMSec;

@@ -49,7 +49,7 @@ namespace ZALDETIA.AV6010.InstallApp
         //Tunnel XML Parameter File access data members.
         private static string m_strServerXMLParameterFileName = "leapfrog_configuration.xml";
         private string m_strLocalXMLParameterFileName = "TunnelConfiguration.xml";
-        private static string m_strTunnelFTPServer = "ftp://192.168.0.50/";
+        private static string m_strTunnelFTPServer = "ftp://" + Properties.Settings.Default.TunnelIPAddress + "/";
 
         //Make the FTP server file directory paths for getting and saving XML packet message parameter files.
         private static string m_strFTPGetXMLFileDirPath = m_strTunnelFTPServer + "xml/";
@@ -63,7 +63,7 @@ namespace ZALDETIA.AV6010.InstallApp
         private int m_nNbrOfRangersInTunnel = 0;
         private string m_strTunnelName = "";
         private int m_nTunnelParameterUpdateCount = 0;
-        private string m_strTunnelDHCPServer = "192.168.0.50";
+        private string m_strTunnelDHCPServer = Properties.Settings.Default.TunnelIPAddress;
         private string m_strLocalIPAddr = "192.168.0.61";
         private bool m_bTunnelAssignedIPAddr = false;
 

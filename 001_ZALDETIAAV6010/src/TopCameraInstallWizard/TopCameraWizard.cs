@@ -609,7 +609,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
             try
             {
                 double dTemp=0.0;
-                if (AV6010Install.parseFractionalData(txtFirstBoxHeightInUserUnits.Text, out dTemp))
+                if (AV6010Install.parseFractionalData(txtFirstBoxHeightInUserUnits.Text, ref dTemp))
                 {
                     m_dFirstBoxHeightInInches = Tunnel.ConvertUserUnitsToInches(dTemp);
                     if (m_dFirstBoxHeightInInches < 0.0)
@@ -748,7 +748,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
 		    try
 		    {
                 double dTemp=0.0;
-                if (AV6010Install.parseFractionalData(txtSecondBoxHeightInUserUnits.Text, out dTemp))
+                if (AV6010Install.parseFractionalData(txtSecondBoxHeightInUserUnits.Text, ref dTemp))
                 {
                     m_dSecondBoxHeightInInches = Tunnel.ConvertUserUnitsToInches(dTemp);
                     if (m_dSecondBoxHeightInInches < 0.0)
@@ -994,7 +994,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
             try
             {
                 double dTemp=0.0;
-                if (AV6010Install.parseFractionalData(txtCameraXScanOffsetInUserUnits.Text,out dTemp))
+                if (AV6010Install.parseFractionalData(txtCameraXScanOffsetInUserUnits.Text,ref dTemp))
                 {
                     m_dCameraXScanOffsetInInches = Tunnel.ConvertUserUnitsToInches(dTemp);
                     if (m_dCameraXScanOffsetInInches < 0.0)
