@@ -2,7 +2,6 @@ using System;
 using System.Threading;
 using System.ComponentModel;
 using System.Windows.Forms;
-using ZALDETIA.AV4000.VisionGaugeTool;
 using System.Collections.Specialized;
 using System.Diagnostics;
 using ZALDETIA.AV6010.FocusQualityDLLLayer;
@@ -1056,15 +1055,13 @@ namespace ZALDETIA.AV6010.InstallApp
                                     nStep = (nStep >> 1);
                                 }
 
-                                if (nSeekGainLevel < 20)
+                                if (nSeekGainLevel <= 20)
                                 {
                                     stopProcessing = true;
                                 }
                                 
-                                // When the gain is at 20 and the step is 32, this subtraction
-                                // wraps the unsigned value, and the > 255 clamp at the top of the
-                                // loop then sets it to 255.
-                                nSeekGainLevel -= nStep;
+                                // The step is cut so the unsigned gain never goes below 20.
+                                nSeekGainLevel -= Math.Min(nStep, nSeekGainLevel - 20);
                             }
                             else
                             {

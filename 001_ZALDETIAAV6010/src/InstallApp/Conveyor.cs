@@ -350,9 +350,9 @@ private eDimensioningCertModeUnits m_eDimensioningModeUnits;
                     }
 
                     // Dimensioning is cleared before reading, so a missing element or attribute
-                    // leaves it disabled; in write mode it also ends up false, since the attribute
-                    // is only read.
-                    m_bPackageDimensioningEnabled = false;
+                    // leaves it disabled; a write keeps the value read, since the attribute is
+                    // only read.
+                    if (bReadParam) m_bPackageDimensioningEnabled = false;
                     XmlNode xmlDimensioningNode = xmlSysConfigTag["Dimensioning_Settings"];
                     if (xmlDimensioningNode != null)
                     {
@@ -406,7 +406,7 @@ private eDimensioningCertModeUnits m_eDimensioningModeUnits;
 
                         // Units default to inches, and only a Mode value of exactly 2 selects
                         // centimetres; any other number keeps inches.
-                        m_eDimensioningModeUnits = eDimensioningCertModeUnits.Inches;
+                        if (bReadParam) m_eDimensioningModeUnits = eDimensioningCertModeUnits.Inches;
                         XmlNode xmlCertNode = xmlDimensioningNode["CERT"];
                         if (xmlCertNode != null)
                         {

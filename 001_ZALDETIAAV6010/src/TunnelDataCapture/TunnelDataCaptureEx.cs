@@ -1285,11 +1285,11 @@ namespace ZALDETIA.AV6010.TunnelDataCapture
 
                             if (1 == nNbrOfDataTransfers)
                             {
-                                // The first received block carries the expected image size as a
-                                // 32-bit big-endian value in bytes 2..5, so byte 2 ends up most
-                                // significant. Example: bytes 2..5 of 00 1D 4C 36 give 0x001D4C36
-                                // = 1,920,054 bytes. This assumes the first Read returned at least
-                                // 6 bytes.
+                                // The first received block carries the expected image size as the
+                                // BMP header's 32-bit little-endian file size in bytes 2..5, so byte
+                                // 5 ends up most significant. Example: bytes 2..5 of 36 4C 1D 00
+                                // give 0x001D4C36 = 1,920,054 bytes. This assumes the first Read
+                                // returned at least 6 bytes.
                                 for (int i = 5; i > 1; i--)
                                 {
                                     m_uExpectedSizeOfImageInBytes <<= 8;
