@@ -202,7 +202,9 @@ namespace AlreRen
                 // Image.FromFile raises OutOfMemoryException for invalid or unsupported image
                 // data, hence the -20 case below. If loading throws, the previous image is already
                 // disposed and the field stays null.
-                m_UserImage = (Bitmap)(System.Drawing.Image.FromFile(strImageFilename));
+                // GetFullPath maps a path written with backslashes under Mono's IO mapping;
+                // Image.FromFile alone does not.
+                m_UserImage = (Bitmap)(System.Drawing.Image.FromFile(System.IO.Path.GetFullPath(strImageFilename)));
 
                 //
                 // Initialize the new image display parameters.
