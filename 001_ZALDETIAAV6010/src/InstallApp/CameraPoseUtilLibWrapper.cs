@@ -1,3 +1,4 @@
+using System;
 using System.Runtime.InteropServices;
 
 namespace ZALDETIA.AV6010.InstallApp
@@ -12,6 +13,6 @@ namespace ZALDETIA.AV6010.InstallApp
         [DllImport("CameraPoseUtility.dll",
         EntryPoint = "ComputeCameraPose",
         CharSet = CharSet.Ansi)]
-        public static extern int ComputeCameraPose(ComputeCameraPose hThis, string strInputParamFilename);
+        public static extern int ComputeCameraPose(IntPtr hThis, string strInputParamFilename);
     }
 }

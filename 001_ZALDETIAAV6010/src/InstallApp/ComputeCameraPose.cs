@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Threading;
 using System.Collections.Specialized;
 using System.Threading.Tasks;
+using System.Runtime.InteropServices;
 
 namespace ZALDETIA.AV6010.InstallApp
 {
@@ -201,10 +202,11 @@ namespace ZALDETIA.AV6010.InstallApp
             // the wrapper holds it as the progress callback.
             m_pFNProgressCallbackDelgate = new FPTR_Progress(UpdatePoseUtilityProgress);
 
+            GCHandle hThis = GCHandle.Alloc(this);
             try
             {
                 CameraPoseUtilLibWrapper.SetProgressCallbackFn(m_pFNProgressCallbackDelgate);
-                CameraPoseUtilLibWrapper.ComputeCameraPose(this, strInputParamFileName);
+                CameraPoseUtilLibWrapper.ComputeCameraPose(GCHandle.ToIntPtr(hThis), strInputParamFileName);
             }
             catch (Exception exceptionVar)
             {
@@ -215,6 +217,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 // through AsyncCompletedEventArgs.Error.
                 e = exceptionVar;
             }
+            hThis.Free();
 
             if (m_hAsyncOperation != null)
             {
@@ -225,8 +228,9 @@ namespace ZALDETIA.AV6010.InstallApp
         }
 
 
-        private static void UpdatePoseUtilityProgress(ComputeCameraPose hComputeCameraPose, int nPercentComplete, string strProgessMsg)
+        private static void UpdatePoseUtilityProgress(IntPtr hThis, int nPercentComplete, string strProgessMsg)
         {
+            ComputeCameraPose hComputeCameraPose = (ComputeCameraPose)GCHandle.FromIntPtr(hThis).Target;
             // Progress reported before any operation has been created is dropped.
             if (hComputeCameraPose.m_hAsyncOperation == null)
             {

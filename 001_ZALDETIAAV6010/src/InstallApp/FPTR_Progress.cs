@@ -4,5 +4,5 @@ namespace ZALDETIA.AV6010.InstallApp
     /// Progress callback for camera pose computation; the percentage and message describe the step
     /// reached by the ComputeCameraPose whose GCHandle is passed in.
     /// </summary>
-    public delegate void FPTR_Progress(IntPtr hComputeCameraPose, int nPercentComplete, string strProgressMsg);
+    public delegate void FPTR_Progress(System.IntPtr hComputeCameraPose, int nPercentComplete, string strProgressMsg);
 }
