@@ -132,6 +132,7 @@ namespace ZALDETIA.AV6010.LightCurtainInstallWizard
 				this.LCFinishWizPg});
 			this.wizard1.Size = new System.Drawing.Size(871, 601);
 			this.wizard1.TabIndex = 0;
+			this.wizard1.Load += new System.EventHandler(this.wizard1_Load);
 			//
 			// LCStartWizPg
 			//
