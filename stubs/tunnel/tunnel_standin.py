@@ -267,6 +267,8 @@ class Tunnel:
             s = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
             try:
                 s.bind((cam.ip, 0))
+                # a camera sits on Ethernet: its segments are at most 1460 bytes, not loopback's 64 KB
+                s.setsockopt(socket.IPPROTO_TCP, socket.TCP_MAXSEG, 1460)
                 s.connect((ip, int(port)))
                 s.sendall(img)
                 s.close()
