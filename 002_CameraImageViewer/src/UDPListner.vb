@@ -44,7 +44,9 @@ Public Class UDPListner
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Me.Finalize()
+        ' Closing the socket ends the blocking Receive, so the thread leaves and the port is free.
+        If _listener IsNot Nothing Then _listener.Close()
+        If _thread IsNot Nothing Then _thread.Join(1000)
 
         System.GC.SuppressFinalize(Me)
     End Sub

@@ -6,6 +6,23 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class ZALDETIA_iMX31InterfaceLib
     Public Const IPADDR_STRING_SIZE As UInteger = 16
+    ' The ints iMX31Interface.dll takes for each mode.
+    Public Enum CameraFocusModeType
+        RequestedFocusMode = 0
+        FixedFocusMode = 1
+    End Enum
+    Public Enum CameraVideoGainModeType
+        GainCompensationMode = 0
+        FixedGainMode = 1
+    End Enum
+    Public Enum CameraStatusRequestFlagModeType
+        NoCameraStatusRequest = 0
+        CameraDiagnosticStatusRequest = 1
+    End Enum
+    Public Enum TachometerSourceType
+        ExternalTachometer = 0
+        SimulateAt10KHz = 1
+    End Enum
     ''' <summary>
     ''' Sequential layout keeps the fields in declared order so they line up with the native
     ''' structure. Do not reorder or retype them.

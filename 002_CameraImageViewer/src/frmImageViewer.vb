@@ -477,10 +477,10 @@ Public Class frmImageViewer
                     ReDim socdp(m_nImageSizeInBytes - 1)
                     offsetForImageMiddle = 0
 
-                    ' The row lands at index m_nOffsetToFirstPixel of socdp, leaving the first 22
-                    ' entries zero. The score then covers the first 8170 entries.
-                    Array.Copy(m_arrImageData, (getImageDataReadIndex() * m_nImageSizeInBytes), socdp, _
-                        m_nOffsetToFirstPixel, (m_nImageSizeInBytes - m_nOffsetToFirstPixel))
+                    ' The row's pixels after the 22-byte header land at the start of socdp, and
+                    ' the score covers those 8170 pixels.
+                    Array.Copy(m_arrImageData, (getImageDataReadIndex() * m_nImageSizeInBytes) + m_nOffsetToFirstPixel, socdp, _
+                        0, (m_nImageSizeInBytes - m_nOffsetToFirstPixel))
 
                     dCurrentFocus = FocusMeasurementTool.EvaluateFocus(socdp, m_nImageSizeInBytes - m_nOffsetToFirstPixel, 1)
 
@@ -521,10 +521,10 @@ Public Class frmImageViewer
 
             ' Taps 1 and 2 are the even and odd bytes of 3968 to 4095; taps 3 and 4 are the even
             ' and odd bytes of 4096 to 4223. Each tap has 64 samples, so the divisor below is
-            ' never 0. The offsets index m_arrImageData directly.
+            ' never 0. The offsets are within the ring row being shown.
             oScopeStartIndex = &HF80
             While (oScopeStartIndex <= &HFFF)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(oScopeStartIndex))
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -546,7 +546,7 @@ Public Class frmImageViewer
 
             oScopeStartIndex = &HF80 + 1
             While (oScopeStartIndex <= &HFFF)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(oScopeStartIndex))
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -567,7 +567,7 @@ Public Class frmImageViewer
 
             oScopeStartIndex = &H1000
             While (oScopeStartIndex <= &H107F)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(oScopeStartIndex))
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -589,7 +589,7 @@ Public Class frmImageViewer
 
             oScopeStartIndex = &H1000 + 1
             While (oScopeStartIndex <= &H107F)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(oScopeStartIndex))
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -878,6 +878,8 @@ Public Class frmImageViewer
 
             'Create UDP Packet arrival async. listener.
             SetIlluminationState(True)
+            ' Called while already listening (after Save Focus Images), the listener held is closed first.
+            If (m_CameraImageUDPListner IsNot Nothing) Then m_CameraImageUDPListner.Dispose()
 
             If (m_bUseUDPMultiCast = True) Then
                 m_CameraImageUDPListner = New UDPListner(Me, m_strLocalIPAddr, _
