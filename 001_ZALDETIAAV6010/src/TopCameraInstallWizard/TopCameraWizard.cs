@@ -285,7 +285,6 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
         {
             //Turn off the progress indicator
             formFocusProgress.Close();
-            formFocusProgress.Dispose();
             formFocusProgress = null;
 
             m_FocusDistanceMeasurementData = arg;
@@ -556,7 +555,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
 
         private void topBackOrientationPictBox_Paint(object sender, PaintEventArgs e)
         {
-            m_hCamera.PaintTopCameraPicture(topFrontOrientationPictBox, e, Camera.eTopViewPictureType.BackReadCamera, null);
+            m_hCamera.PaintTopCameraPicture(topBackOrientationPictBox, e, Camera.eTopViewPictureType.BackReadCamera, null);
         }
 
         private void topBackOrientationPictBox_Click(object sender, EventArgs e)
@@ -594,7 +593,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
 
         private void box1HeightPictBox_Paint(object sender, PaintEventArgs e)
         {
-            m_hCamera.PaintTopCameraPicture(topFrontOrientationPictBox, e, Camera.eTopViewPictureType.BoxNbr1AtCamera, null);
+            m_hCamera.PaintTopCameraPicture(box1HeightPictBox, e, Camera.eTopViewPictureType.BoxNbr1AtCamera, null);
         }
 
         /// <summary>
@@ -738,7 +737,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
 
         private void box2HeightPictBox_Paint(object sender, PaintEventArgs e)
         {
-            m_hCamera.PaintTopCameraPicture(topFrontOrientationPictBox, e, Camera.eTopViewPictureType.BoxNbr2AtCamera, null);
+            m_hCamera.PaintTopCameraPicture(box2HeightPictBox, e, Camera.eTopViewPictureType.BoxNbr2AtCamera, null);
         }
 
         private void txtSecondBoxHeightInUserUnits_TextChanged(object sender, EventArgs e)
