@@ -126,9 +126,8 @@ namespace CSharpTests
         [Fact]
         public void DimensionListenerFailsWithoutAValidResult()
         {
-            // NoError stands for any error: a number that doesn't convert ends as GenericException.
             foreach (Tuple<string, Listener.eErrorCode> k in new[] { Tuple.Create((string)null, Listener.eErrorCode.Timeout),
-                Tuple.Create("12.2x9.1", Listener.eErrorCode.DimResultStringParamCount), Tuple.Create("12.2xABCx3.9", Listener.eErrorCode.NoError) })
+                Tuple.Create("12.2x9.1", Listener.eErrorCode.DimResultStringParamCount), Tuple.Create("12.2xABCx3.9", Listener.eErrorCode.ParamConversionError) })
             {
                 Listener l = new Listener(new Listener.RcvPkgDimMsgInputParams { m_hTunnel = f.Tunnel, m_nReceiveMsgTimeoutInMSec = 1500 });
                 Thread t = new Thread(delegate () { l.ReceivePkgDimResultsMsg(null); });
@@ -137,8 +136,7 @@ namespace CSharpTests
                 t.Join();
                 string strError;
                 Listener.eErrorCode code = l.GetErrorStatus(out strError);
-                Assert.NotEqual(Listener.eErrorCode.NoError, code);
-                if (k.Item2 != Listener.eErrorCode.NoError) Assert.Equal(k.Item2, code);
+                Assert.Equal(k.Item2, code);
             }
 
             // The wizard's Cancel while a box is measured.

@@ -616,10 +616,9 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                                         // the specified array is null. 
                                         SetError(eErrorCode.InvalidMsgData, exc);
                                     }
-                                    catch (System.InvalidCastException exc)
+                                    catch (System.FormatException exc)
                                     {
-                                        // The first type of argument specified to this method
-                                        // cannot be converted to the second type of argument.
+                                        // A part of the result text is not a number.
                                         SetError(eErrorCode.ParamConversionError, exc);
                                     }
                                     catch (System.Exception exc)
