@@ -1,13 +1,12 @@
 using System;
 using System.Globalization;
 using System.IO;
-using System.Reflection;
-using System.Runtime.CompilerServices;
 using System.Threading;
 using System.Windows.Forms;
 using Xunit;
 using ZALDETIA.AV6010.AutoCalibrateInstallWizard;
 using ZALDETIA.AV6010.InstallApp;
+using static CSharpTests.TestTunnel;
 
 namespace CSharpTests
 {
@@ -20,28 +19,8 @@ namespace CSharpTests
     [Collection("Camera calibration")]
     public class CameraCalibrationTests
     {
-        // This PC's address for the tests: the camera stand-in streams its rows to port 4001 here,
-        // apart from a running program's.
-        const string Pc = "127.0.0.62";
-        const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance;
-
-        // The runner loads a shadow copy of the program; its native stand-ins go beside it.
-        static CameraCalibrationTests()
-        {
-            string from = Path.GetDirectoryName(new Uri(typeof(Camera).Assembly.CodeBase).LocalPath);
-            string to = Path.GetDirectoryName(typeof(Camera).Assembly.Location);
-            foreach (string dll in new[] { "iMX31Interface.dll", "FocusQualityTool.dll", "CameraPoseUtility.dll" })
-                if (from != to) File.Copy(Path.Combine(from, dll), Path.Combine(to, dll), true);
-        }
-
-        static Tunnel NewTunnel(AV6010Install form, [CallerFilePath] string here = "")
-        {
-            Tunnel t = new Tunnel(form);
-            typeof(Tunnel).GetField("m_strLocalIPAddr", Private).SetValue(t, Pc);
-            typeof(Tunnel).GetMethod("LoadTunnelParameterDoc", Private).Invoke(t, new object[] {
-                Path.Combine(Path.GetDirectoryName(here), "..", "..", "stubs", "tunnel", "ranger_tunnel", "xml", "leapfrog_configuration.xml") });
-            return t;
-        }
+        // This PC's address: the camera stand-in streams its rows to port 4001 here.
+        static readonly string Pc = TestTunnel.Pc(64);
 
         static Camera AddCamera(Tunnel t, int number)
         {
@@ -71,7 +50,7 @@ namespace CSharpTests
             Environment.SetEnvironmentVariable("CAMERA_TARGET_DISTANCE_FILE", targets);
             using (AV6010Install form = new AV6010Install())
             {
-                Tunnel t = NewTunnel(form);
+                Tunnel t = NewTunnel(form, Pc, Sample("ranger_tunnel"));
                 Camera cam = AddCamera(t, 2);
                 Assert.True(cam.TryAssignIPAddressToDevice(cam.getTunnelDeviceMACID, "127.0.0.3"));
                 cam.initializeCameraInterface();
@@ -105,17 +84,15 @@ namespace CSharpTests
         {
             using (AV6010Install form = new AV6010Install())
             {
-                Tunnel t = NewTunnel(form);
-                Ranger ranger = new Ranger(t);
-                ranger.initialize();
-                t.TunnelComponentCollection.Add(ranger.ComponentName, ranger);
-                typeof(Tunnel).GetField("m_hRanger", Private).SetValue(t, ranger);
+                Tunnel t = NewTunnel(form, Pc, Sample("ranger_tunnel"));
+                Ranger ranger = AddRanger(t);
+                Set(t, "m_hRanger", ranger);
                 Conveyor belt = new Conveyor(t, "Conveyor");
                 belt.initialize();
                 t.TunnelComponentCollection.Add(belt.ComponentName, belt);
-                typeof(Tunnel).GetField("m_hConveyor", Private).SetValue(t, belt);
-                typeof(Tunnel).GetField("m_nNbrOfCamerasInTunnel", Private).SetValue(t, 7);
-                typeof(Tunnel).GetField("m_nNbrOfRangersInTunnel", Private).SetValue(t, 1);
+                Set(t, "m_hConveyor", belt);
+                Set(t, "m_nNbrOfCamerasInTunnel", 7);
+                Set(t, "m_nNbrOfRangersInTunnel", 1);
                 for (int n = 1; n <= 7; n++)
                 {
                     Camera cam = AddCamera(t, n);
@@ -128,8 +105,8 @@ namespace CSharpTests
                 {
                     using (AutoCalibrateWizard w = new AutoCalibrateWizard(form, t))
                     {
-                        Assert.Equal(0, typeof(AutoCalibrateWizard).GetMethod("WriteAutoCalibInputParameterFile", Private).Invoke(w, null));
-                        string input = (string)typeof(AutoCalibrateWizard).GetField("m_strParameterFileNameWithPath", Private).GetValue(w);
+                        Assert.Equal(0, Call(w, "WriteAutoCalibInputParameterFile"));
+                        string input = (string)Get(w, "m_strParameterFileNameWithPath");
                         string[] lines = File.ReadAllLines(input);
                         Assert.Equal(new[] { "AutoCalibResults.txt", "270000", "7", "1" }, new[] { lines[1], lines[2], lines[3], lines[4] });
                         int box1 = Array.IndexOf(lines, "8.00, 8.00, 8.00");
@@ -149,9 +126,9 @@ namespace CSharpTests
                         Assert.True(SpinWait.SpinUntil(() => nProgress > 0, 5000));
 
                         // The summary page reads the results back as each camera's device pose.
-                        typeof(AutoCalibrateWizard).GetMethod("AutoCalibUserSummaryWizPg_ShowFromNext", Private).Invoke(w, new object[] { null, EventArgs.Empty });
-                        Assert.True((bool)typeof(AutoCalibrateWizard).GetField("m_bAutoCalUtilityDataValid", Private).GetValue(w));
-                        ListView list = (ListView)typeof(AutoCalibrateWizard).GetField("userSummaryListView", Private).GetValue(w);
+                        Call(w, "AutoCalibUserSummaryWizPg_ShowFromNext", null, EventArgs.Empty);
+                        Assert.True((bool)Get(w, "m_bAutoCalUtilityDataValid"));
+                        ListView list = (ListView)Get(w, "userSummaryListView");
                         Assert.Equal(7, list.Items.Count);
                         foreach (ListViewItem item in list.Items)
                         {

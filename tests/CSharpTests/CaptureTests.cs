@@ -5,80 +5,27 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
-using System.Reflection;
-using System.Runtime.CompilerServices;
-using System.Runtime.ExceptionServices;
 using System.Text;
 using System.Threading;
 using System.Windows.Forms;
-using System.Xml;
 using Xunit;
 using ZALDETIA.AV6010.InstallApp;
 using ZALDETIA.AV6010.PackageDimensioningWizard;
 using ZALDETIA.AV6010.TunnelDataCapture;
 using ZALDETIA.AV6010.VerifyTunnelCalibrationWizard;
+using static CSharpTests.TestTunnel;
 using Listener = ZALDETIA.AV6010.PkgDimResultsListener.PkgDimensionResultsListener;
 
 namespace CSharpTests
 {
-    /// <summary>
-    /// The ranger sample tunnel built as the program's start-up builds it, on a loopback address
-    /// of its own; the test plays the devices' heartbeats (camera N at 127.0.0.N+1).
-    /// </summary>
+    // The ranger sample tunnel built as the program's start-up builds it.
     public class SampleTunnel : IDisposable
     {
-        // An address of this run's own, so that other runs' tunnels and stand-ins don't share its ports.
-        public static readonly string Pc = "127.0.0." + (100 + System.Diagnostics.Process.GetCurrentProcess().Id % 150);
+        public static readonly string Pc = TestTunnel.Pc(62);
         public AV6010Install Form;
         public Tunnel Tunnel;
 
-        public SampleTunnel()
-        {
-            // The runner loads a shadow copy of the program; its camera interface stand-in goes beside it.
-            string from = Path.Combine(Path.GetDirectoryName(new Uri(typeof(Camera).Assembly.CodeBase).LocalPath), "iMX31Interface.dll");
-            string to = Path.Combine(Path.GetDirectoryName(typeof(Camera).Assembly.Location), "iMX31Interface.dll");
-            if (!File.Exists(to)) File.Copy(from, to);
-            CaptureTests.OnUiThread(delegate
-            {
-                Form = new AV6010Install();
-                Tunnel = new Tunnel(Form);
-                // The main window builds its tunnel in its Shown handler, after that choice.
-                typeof(AV6010Install).GetField("m_hTunnel", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(Form, Tunnel);
-                // initialize() asks a person to pick the interface on a PC without a tunnel address.
-                typeof(Tunnel).GetField("m_strLocalIPAddr", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(Tunnel, Pc);
-                Tunnel.TunnelParameterXMLDoc.Load(Path.Combine(Path.GetDirectoryName(Here()), "../../stubs/tunnel/ranger_tunnel/xml/leapfrog_configuration.xml"));
-                XmlDocument doc = Tunnel.TunnelParameterXMLDoc;
-                XmlNode rangerMac = doc.SelectSingleNode("//Ranger_Configuration/Network/@MAC_ID");
-                bool bDone = false;
-                Thread beats = new Thread(delegate ()
-                {
-                    for (; !bDone; Thread.Sleep(200))
-                    {
-                        // The address text the rangefinder reports; nothing is sent to it.
-                        Beat(69, 1, rangerMac == null ? "00-0E-13-00-00-00" : rangerMac.Value, "192.168.0.40");
-                        int n = 2;
-                        foreach (XmlNode mac in doc.SelectNodes("//Camera_Configuration/Network/@MAC_ID"))
-                            Beat(191, 60, mac.Value, "127.0.0." + n++);
-                    }
-                });
-                beats.IsBackground = true;
-                beats.Start();
-                int nStatus = Tunnel.CreateTunnelComponents();
-                bDone = true;
-                beats.Join();
-                Assert.Equal(0, nStatus);
-            });
-        }
-
-        static string Here([CallerFilePath] string p = "") { return p; }
-
-        static void Beat(int size, int at, string mac, string ip)
-        {
-            byte[] b = new byte[size];
-            Encoding.ASCII.GetBytes(mac).CopyTo(b, at);
-            Encoding.ASCII.GetBytes(ip).CopyTo(b, at + 18);
-            using (UdpClient u = new UdpClient()) u.Send(b, b.Length, Pc, 10002);
-        }
+        public SampleTunnel() { OnUiThread(delegate { Form = new AV6010Install(); Tunnel = Build(Form, Pc, Sample("ranger_tunnel")); }); }
 
         public void Dispose() { Tunnel.Shutdown(); }
     }
@@ -95,9 +42,7 @@ namespace CSharpTests
             {
                 using (DimensioningCalibrationWizard w = new DimensioningCalibrationWizard(f.Form, f.Tunnel))
                 {
-                    w.Show();
-                    Gui.Wizard.Wizard wiz = Find<Gui.Wizard.Wizard>(w, "wizard1");
-                    wiz.Next();
+                    Gui.Wizard.Wizard wiz = ShowWizard(w);
                     Measure(w, wiz, "1", "12", "9", "4", "12.2 x 9.1 x 3.9", true);
                     Measure(w, wiz, "2", "20", "10", "15", "20.3x10.2x15.4", false);
                     PumpUntil(() => wiz.Page.Name == "SummaryWizPg");
@@ -159,9 +104,7 @@ namespace CSharpTests
             {
                 using (VerifyCalibrationWizard w = new VerifyCalibrationWizard(f.Form, f.Tunnel))
                 {
-                    w.Show();
-                    Gui.Wizard.Wizard wiz = Find<Gui.Wizard.Wizard>(w, "wizard1");
-                    wiz.Next();
+                    Gui.Wizard.Wizard wiz = ShowWizard(w);
                     wiz.Next();  // the capture page starts the capture
                     Camera[] cams = Cameras();
                     byte[][] images = new byte[cams.Length][];
@@ -246,16 +189,8 @@ namespace CSharpTests
         static void PassBox()
         {
             Thread.Sleep(300);
-            using (UdpClient u = new UdpClient())
-                for (uint i = 0; i < 45; i++)
-                {
-                    uint[] v = { i * 10, 3000, unchecked((uint)-15000), 15000, (i >= 20 && i < 25) ? (uint)Ranger.eFocusDataCondition.kFocusDataConditionEncoderTrigger : 0, 1 << 16 };
-                    byte[] b = new byte[25];
-                    b[0] = 65;
-                    for (int k = 0; k < 24; k++) b[1 + k] = (byte)(v[k / 4] >> (24 - 8 * (k % 4)));
-                    u.Send(b, b.Length, SampleTunnel.Pc, 5000);
-                    Thread.Sleep(2);
-                }
+            for (uint i = 0; i < 45; i++, Thread.Sleep(2))
+                Send(SampleTunnel.Pc, 5000, Focus(i * 10, 3000, unchecked((uint)-15000), 15000, (i >= 20 && i < 25) ? (uint)Ranger.eFocusDataCondition.kFocusDataConditionEncoderTrigger : 0, 1 << 16));
         }
 
         static void SendDim(int type, string text)
@@ -264,10 +199,8 @@ namespace CSharpTests
             b[14] = (byte)type;
             b[26] = (byte)t.Length;
             t.CopyTo(b, 27);
-            using (UdpClient u = new UdpClient()) u.Send(b, b.Length, SampleTunnel.Pc, 10001);
+            Send(SampleTunnel.Pc, 10001, b);
         }
-
-        static T Find<T>(Control root, string name) where T : Control { return (T)root.Controls.Find(name, true)[0]; }
 
         static void PumpUntil(Func<bool> done)
         {
@@ -276,26 +209,6 @@ namespace CSharpTests
                 Assert.True(DateTime.Now < end, "timed out");
                 Application.DoEvents();
             }
-        }
-
-        // Mono runs every WindowsFormsSynchronizationContext on the thread that made the first one;
-        // a thread of these tests keeps a message loop for it in case no other test made one.
-        static readonly SynchronizationContext Ui = StartUi();
-
-        static SynchronizationContext StartUi()
-        {
-            SynchronizationContext ctx = null;
-            ManualResetEvent ready = new ManualResetEvent(false);
-            new Thread(delegate () { ctx = new WindowsFormsSynchronizationContext(); ready.Set(); Application.Run(); }) { IsBackground = true }.Start();
-            ready.WaitOne();
-            return ctx;
-        }
-
-        internal static void OnUiThread(Action a)
-        {
-            Exception error = null;
-            Ui.Send(delegate { try { a(); } catch (Exception e) { error = e; } }, null);
-            if (error != null) ExceptionDispatchInfo.Capture(error).Throw();
         }
     }
 }
