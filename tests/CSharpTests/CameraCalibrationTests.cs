@@ -59,12 +59,17 @@ namespace CSharpTests
                 {
                     // Boxes of 8 and 16 in under the Top camera (Z 74 in, 10 degrees); the fine
                     // search steps 0.4 in.
+                    // Each measurement writes its focus data, text and picture, into the data folder.
+                    string focusData = Path.Combine(t.LocalDataFileDirectoryPath, cam.ComponentName + "_8000_" + cam.FocusTargetPosition + "_FocusData");
                     foreach (double target in new[] { 67.02, 58.89 })
                     {
+                        File.Delete(focusData + ".txt");
+                        File.Delete(focusData + ".png");
                         File.WriteAllText(targets, "127.0.0.3 " + target.ToString(CultureInfo.InvariantCulture) + "\n");
                         CameraFocusDistanceMeasurement.MeasureFocusCompletedEventArgs r = Measure(cam, false);
                         Assert.Equal(0, r.Status);
                         Assert.InRange(r.ObjectDistanceInInches, target - 0.4, target + 0.4);
+                        Assert.True(File.Exists(focusData + ".txt") && File.Exists(focusData + ".png"));
                     }
                     CameraFocusDistanceMeasurement.MeasureFocusCompletedEventArgs cancelled = Measure(cam, true);
                     Assert.True(cancelled.Cancelled);

@@ -310,7 +310,9 @@ namespace ZALDETIA.AV6010.InstallApp
                     
                     System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, ip, bytes);
                     imageBitmap.UnlockBits(imageData);
-                    imageBitmap.Save(strPixelImage);
+                    // GetFullPath maps a path written with backslashes under Mono's IO mapping;
+                    // Bitmap.Save alone does not.
+                    imageBitmap.Save(Path.GetFullPath(strPixelImage));
                 }
             }
             catch (Exception e)
