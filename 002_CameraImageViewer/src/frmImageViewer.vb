@@ -315,6 +315,8 @@ Public Class frmImageViewer
             Return
         End If
         m_strDeviceIPAddr = cameraIPAddrDlg.CameraIPAddress
+        ' Disposed here, so the error boxes it owned are let go on this thread, not by the finalizer.
+        cameraIPAddrDlg.Dispose()
 
         lblCameraIPAddr.Text = "Camera PQIII IP Address: " + m_strDeviceIPAddr + "::" + CStr(m_n8KCameraImageDataPort)
         Me.Text = "Camera Image Viewer -- " + m_strDeviceIPAddr
