@@ -57,10 +57,10 @@ namespace CSharpTests
                 cam.SetupCameraToMultiCastImageData();
                 try
                 {
-                    // Boxes of 8 and 16 in under the Top camera (Z 74 in, 10 degrees); the fine
-                    // search steps 0.4 in.
                     // Each measurement writes its focus data, text and picture, into the data folder.
                     string focusData = Path.Combine(t.LocalDataFileDirectoryPath, cam.ComponentName + "_8000_" + cam.FocusTargetPosition + "_FocusData");
+                    // Boxes of 8 and 16 in under the Top camera (Z 74 in, 10 degrees); the fine
+                    // search steps 0.4 in.
                     foreach (double target in new[] { 67.02, 58.89 })
                     {
                         File.Delete(focusData + ".txt");
