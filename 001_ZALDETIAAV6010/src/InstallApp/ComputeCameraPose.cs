@@ -219,11 +219,11 @@ namespace ZALDETIA.AV6010.InstallApp
             }
             hThis.Free();
 
-            if (m_hAsyncOperation != null)
+            if (asyncOp != null)
             {
                 // The status passed is always 0. The canceled flag is true only when CancelAsync
                 // removed the task ID from userStateLifetime before the calculation returned.
-                this.CompletionMethod(0, e, TaskCancelled((Object)m_hAsyncOperation.UserSuppliedState), m_hAsyncOperation);
+                this.CompletionMethod(0, e, TaskCancelled((Object)asyncOp.UserSuppliedState), asyncOp);
             }
         }
 
