@@ -490,10 +490,10 @@ namespace ZALDETIA.AV6010.InstallApp
                 }
                 catch
                 {
-                    // When the attribute itself is missing, anglesAttr is null and this Name
-                    // access throws into the outer catch instead of logging a warning.
+                    // When the attribute itself is missing, anglesAttr is null, so the warning
+                    // names the attribute directly.
                     this.m_DevicePose.m_dRoll = 0;
-                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + anglesAttr.Name);
+                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Roll");
                 }
 
                 anglesAttr = angleNode.Attributes["Pitch"];
@@ -511,7 +511,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 catch
                 {
                     this.m_DevicePose.m_dPitch = 0;
-                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + anglesAttr.Name);
+                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Pitch");
                 }
 
                 anglesAttr = angleNode.Attributes["Yaw"];
@@ -529,7 +529,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 catch
                 {
                     this.m_DevicePose.m_dYaw = 0;
-                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + anglesAttr.Name);
+                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Yaw");
                 }
 
                 XmlNode offsetNode = mountPoseNode["Offsets"];
@@ -551,7 +551,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 catch
                 {
                     this.m_DevicePose.m_dX = 0;
-                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + offsetsAttr.Name);
+                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "X");
                 }
 
                 offsetsAttr = offsetNode.Attributes["Y"];
@@ -569,7 +569,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 catch
                 {
                     this.m_DevicePose.m_dY = 0;
-                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + offsetsAttr.Name);
+                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Y");
                 }
 
                 offsetsAttr = offsetNode.Attributes["Z"];
@@ -587,7 +587,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 catch
                 {
                     this.m_DevicePose.m_dZ = 0;
-                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + offsetsAttr.Name);
+                    this.Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Z");
                 }
 
             }
