@@ -69,19 +69,22 @@ namespace CSharpTests
         }
 
         [Fact]
-        public void DimensionListenerFailsWithoutAValidResult()
+        public void DimensionListenerReadsPointDecimalsInAnyCultureAndFailsWithoutAValidResult()
         {
             foreach (Tuple<string, Listener.eErrorCode> k in new[] { Tuple.Create((string)null, Listener.eErrorCode.Timeout),
-                Tuple.Create("12.2x9.1", Listener.eErrorCode.DimResultStringParamCount), Tuple.Create("12.2xABCx3.9", Listener.eErrorCode.ParamConversionError) })
+                Tuple.Create("12.2x9.1", Listener.eErrorCode.DimResultStringParamCount), Tuple.Create("12.2xABCx3.9", Listener.eErrorCode.ParamConversionError),
+                Tuple.Create("12.50x8.00x4.25", Listener.eErrorCode.NoError) })
             {
                 Listener l = new Listener(new Listener.RcvPkgDimMsgInputParams { m_hTunnel = f.Tunnel, m_nReceiveMsgTimeoutInMSec = 1500 });
-                Thread t = new Thread(delegate () { l.ReceivePkgDimResultsMsg(null); });
+                // A worker thread of a PC whose culture writes decimals with a comma.
+                Thread t = new Thread(delegate () { l.ReceivePkgDimResultsMsg(null); }) { CurrentCulture = new System.Globalization.CultureInfo("de-DE") };
                 t.Start();
                 while (k.Item1 != null && !t.Join(100)) SendDim(18, k.Item1);
                 t.Join();
                 string strError;
                 Listener.eErrorCode code = l.GetErrorStatus(out strError);
                 Assert.Equal(k.Item2, code);
+                if (code == Listener.eErrorCode.NoError) Assert.Equal(12.5, l.m_PkgDimensionResults.m_dPkgLengthInUserUnits);
             }
 
             // The wizard's Cancel while a box is measured.

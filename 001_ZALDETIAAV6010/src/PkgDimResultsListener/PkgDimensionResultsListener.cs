@@ -598,11 +598,11 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                                         if (strArray.GetLength(0) == 3)
                                         {
                                             m_PkgDimensionResults.m_dPkgLengthInUserUnits =
-                                                Convert.ToDouble(strArray[0].Trim());
+                                                Convert.ToDouble(strArray[0].Trim(), System.Globalization.CultureInfo.InvariantCulture);
                                             m_PkgDimensionResults.m_dPkgWidthInUserUnits =
-                                                Convert.ToDouble(strArray[1].Trim());
+                                                Convert.ToDouble(strArray[1].Trim(), System.Globalization.CultureInfo.InvariantCulture);
                                             m_PkgDimensionResults.m_dPkgHeightInUserUnits =
-                                                Convert.ToDouble(strArray[2].Trim());
+                                                Convert.ToDouble(strArray[2].Trim(), System.Globalization.CultureInfo.InvariantCulture);
 
                                             bStatus = true;
                                         }
