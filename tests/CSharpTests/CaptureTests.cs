@@ -110,6 +110,7 @@ namespace CSharpTests
                     Gui.Wizard.Wizard wiz = ShowWizard(w);
                     wiz.Next();  // the capture page starts the capture
                     Camera[] cams = Cameras();
+                    Upload("127.0.0.99", new byte[0], 0);  // a host that is no tunnel device
                     byte[][] images = new byte[cams.Length][];
                     for (int i = 0; i < cams.Length; i++)
                     {

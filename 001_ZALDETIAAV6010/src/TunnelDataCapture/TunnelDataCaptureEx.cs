@@ -332,6 +332,9 @@ namespace ZALDETIA.AV6010.TunnelDataCapture
                     // Prepare to log the Ranger Data to a file.
                     m_LogMemoryStream = new MemoryStream(TunnelDataCaptureEx.m_nMemoryStreamLogSize);
                     m_CurrentMemoryStreamLogSize = 0;
+                    m_nRangerPostTriggerIndex = 0;
+                    Array.Clear(m_arrPreTriggerFocusData, 0, m_arrPreTriggerFocusData.Length);
+                    Array.Clear(m_arrPostTriggerFocusData, 0, m_arrPostTriggerFocusData.Length);
                     m_eRangerState = eRangerDataCaptureState.PreTrigger;
                     m_bRecordFocusData = true;
                 }
@@ -365,8 +368,7 @@ namespace ZALDETIA.AV6010.TunnelDataCapture
                         string strCameraName = "Camera_" + strIPAddress;
                         TunnelDevice hDevice = null;
                         // If the address matches no tunnel device, hDevice stays null. The name
-                        // fallback is then used, but the cast and the ComponentName access below
-                        // are given a null device.
+                        // fallback is then used and the connection is rejected below.
                         if (hTunnel.GetTunnelDeviceFromIPAddress(strIPAddress, ref hDevice))
                         {
                             strCameraName = hDevice.ComponentName;
@@ -374,7 +376,13 @@ namespace ZALDETIA.AV6010.TunnelDataCapture
 
                         // Each camera may send only one image per capture. A second connection
                         // from the same device name is closed and a warning is logged.
-                        if (hashtableOfCameraTransferOperations.Contains(strCameraName))
+                        if (hDevice == null)
+                        {
+                            socketToCameraClient.Client.Close();
+                            strExceptionMessage = string.Format("{0} is not a tunnel device; its connection was rejected.", strCameraName);
+                            m_InputParams.m_hTunnel.MainForm.addWarningMessage(strExceptionMessage);
+                        }
+                        else if (hashtableOfCameraTransferOperations.Contains(strCameraName))
                         {
                             socketToCameraClient.Client.Close();
                             strExceptionMessage = string.Format("{0} camera's attempt to transmit another image was rejected.", strCameraName);
@@ -966,9 +974,8 @@ namespace ZALDETIA.AV6010.TunnelDataCapture
                             m_arrPostTriggerFocusData[m_nRangerPostTriggerIndex] = arg;
                             m_nRangerPostTriggerIndex++;
                             m_nRangerPostTriggerIndex &= TunnelDataCaptureEx.m_nRangerPrePostTriggerDataArrayMask;
-                            // The post index is never reset, so a later capture starts where this
-                            // one stopped. Finished is only reached when the index wraps back to
-                            // 0.
+                            // The post index is reset when each capture starts. Finished is only
+                            // reached when the index wraps back to 0.
                             if (m_nRangerPostTriggerIndex == 0)  // Wrapped
                             {
                                 m_eRangerState = eRangerDataCaptureState.Finished;
