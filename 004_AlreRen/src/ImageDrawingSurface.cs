@@ -225,7 +225,9 @@ namespace AlreRen
                     Rectangle bit32Rect = new System.Drawing.Rectangle(0, 0, m_UserImage.Width, m_UserImage.Height);
                     try
                     {
+                        Bitmap loadedImage = m_UserImage;
                         m_UserImage = m_UserImage.Clone(bit32Rect, System.Drawing.Imaging.PixelFormat.Format32bppPArgb);
+                        loadedImage.Dispose();
                     }
                     catch (System.OutOfMemoryException)
                     {
