@@ -277,7 +277,7 @@ private eDimensioningCertModeUnits m_eDimensioningModeUnits;
                             {
                                 // Bad data and so use fall back default data value.
                                 m_dTachNamePlateResolutionCountsPerInch = 20.0F; // Experimentally determined for compact Mini Beast configuration
-                                Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + nodeAttr.Name);
+                                Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + "Value");
                             }
 
 
@@ -293,7 +293,7 @@ private eDimensioningCertModeUnits m_eDimensioningModeUnits;
                             {
                                 // Bad data and so use fall back default data value.
                                 m_dConveyorSpeedInFtPerMinute = 250.0F;
-                                Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + nodeAttr.Name);
+                                Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + "Value");
                             }
 
                             childNode = xmlTachometerTag[TACH_SCALE_FACTOR];
@@ -308,7 +308,7 @@ private eDimensioningCertModeUnits m_eDimensioningModeUnits;
                             {
                                 // Bad data and so use fall back default data value.
                                 m_dScaleFactor = 1.0F;
-                                Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + nodeAttr.Name);
+                                Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + "Value");
                             }
                         }
                         else
@@ -345,7 +345,7 @@ private eDimensioningCertModeUnits m_eDimensioningModeUnits;
                         {
                             // Bad data and so use fall back default data value.
                             m_dBeltWidthInInches = m_dMaximumConveyorWidthInInches;
-                            Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + xmlBeltWidthAttr.Name);
+                            Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid data for attribute: " + BELT_WIDTH);
                         }
                     }
 

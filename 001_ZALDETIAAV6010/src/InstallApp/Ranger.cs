@@ -367,7 +367,7 @@ namespace ZALDETIA.AV6010.InstallApp
                     catch
                     {
                         m_dOperatingRangeLeftInInches = -20.0;
-                        Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + xmlPoseAttribute.Name);
+                        Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Left");
                     }
 
 
@@ -386,7 +386,7 @@ namespace ZALDETIA.AV6010.InstallApp
                     catch
                     {
                         m_dOperatingRangeRightInInches = 20.0;
-                        Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + xmlPoseAttribute.Name);
+                        Tunnel.MainForm.addWarningMessage(ComponentName + " has invalid pose data for attribute: " + "Right");
                     }
 
                 }
