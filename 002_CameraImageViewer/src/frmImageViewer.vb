@@ -996,6 +996,7 @@ Public Class frmImageViewer
                         Next
 
                         swHistoDataFile.Close()
+                        imageDataFromDisk.Dispose()
 
                     Catch ex As Exception
                         Cursor.Current = Cursors.Default
