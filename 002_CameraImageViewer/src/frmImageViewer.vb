@@ -38,9 +38,6 @@ Public Class frmImageViewer
     Public m_nImageSizeInBytes As Integer = 8192
     'Offset from top left corner of first pixel in bitmap.
     Public m_nOffsetToFirstPixel As Integer = 22
-    ''' <summary>
-    ''' MouseMove uses the literal 128 for the row count, so a change here must be made there too.
-    ''' </summary>
     Dim m_NbrOfRowsinBMP As Integer = 128
     Dim m_ImageBMP As Bitmap
     Dim m_nCurrentImageRow As Integer
@@ -213,22 +210,24 @@ Public Class frmImageViewer
         newlistitem = New ListViewItem(arrStatisticsRowDescriptions)
         ListView1.Items.Add(newlistitem)
 
-        Dim d0 As Double = 1400.0#
-        Dim d1 As Double = 4095.0#
-        Dim d2 As Double = 5300.0#
-        Dim d3 As Object = 1.07
-        Dim d4, d5 As Double
+        Dim dPeakOffset As Double = 1400.0#
+        Dim dCenterPixel As Double = 4095.0#
+        Dim dDistance As Double = 5300.0#
+        Dim dGainScale As Double = 1.07
+        Dim dCosToUpperPeak, dCosToLowerPeak As Double
 
         Dim j As Integer
         For j = 0 To m_nImageSizeInBytes - 1
-            ' d4 and d5 are d2 divided by the hypotenuse of d2 and the offset of j from d1 + d0
-            ' and from d1 - d0. Each lies in (0, 1] and equals 1 at its point.
-            d4 = d2 / Sqrt(d2 * d2 + ((j - d1 - d0) ^ 2))
-            d5 = d2 / Sqrt(d2 * d2 + ((j - d1 + d0) ^ 2))
-            ' Gain = 65536 / (d4 * d5 * d3). At j = 4095 both factors are 5300 / 5481.8 = 0.967,
-            ' and the product times 1.07 is about 1.000, so the entry is about 65517 (gain 1.0).
-            ' At j = 0, d4 = 0.694 and d5 = 0.891, giving about 98980 (gain 1.51).
-            m_arrGainWarpTable(j) = Convert.ToInt32((1.0# / ((d4 * d5) * d3)) * (65536.0#))
+            ' dCosToUpperPeak and dCosToLowerPeak are dDistance divided by the hypotenuse of
+            ' dDistance and the offset of j from dCenterPixel + dPeakOffset and from
+            ' dCenterPixel - dPeakOffset. Each lies in (0, 1] and equals 1 at its point.
+            dCosToUpperPeak = dDistance / Sqrt(dDistance * dDistance + ((j - dCenterPixel - dPeakOffset) ^ 2))
+            dCosToLowerPeak = dDistance / Sqrt(dDistance * dDistance + ((j - dCenterPixel + dPeakOffset) ^ 2))
+            ' Gain = 65536 / (dCosToUpperPeak * dCosToLowerPeak * dGainScale). At j = 4095 both
+            ' factors are 5300 / 5481.8 = 0.967, and the product times 1.07 is about 1.000, so the
+            ' entry is about 65517 (gain 1.0). At j = 0, dCosToUpperPeak = 0.694 and
+            ' dCosToLowerPeak = 0.891, giving about 98980 (gain 1.51).
+            m_arrGainWarpTable(j) = Convert.ToInt32((1.0# / ((dCosToUpperPeak * dCosToLowerPeak) * dGainScale)) * (65536.0#))
         Next
 
         Me.Text = "Camera Image Viewer -- " + m_strDeviceIPAddr
@@ -337,7 +336,7 @@ Public Class frmImageViewer
     ''' Stops the stream, then puts the camera back in requested-focus, gain-compensation and
     ''' diagnostic-status modes, so the fixed modes set by this form do not persist.
     ''' </summary>
-    Private Sub UDPListnerForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmImageViewer_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         Me.StopListening()
 
@@ -377,8 +376,7 @@ Public Class frmImageViewer
     ''' nextImageDataWriteIndex.
     ''' </summary>
     Public Function getImageDataWriteIndex() As Integer
-        Dim uRetAtomic As Long = Interlocked.Read(m_arrImageDataWR)
-        Return (uRetAtomic And m_ImageDataIndexMask)
+        Return (Interlocked.Read(m_arrImageDataWR) And m_ImageDataIndexMask)
     End Function
     Public Function nextImageDataWriteIndex() As Integer
         Return (Interlocked.Increment(m_arrImageDataWR) And m_ImageDataIndexMask)
@@ -416,8 +414,8 @@ Public Class frmImageViewer
         Dim bytePixel As Byte
         Dim uRowIndex As Integer
         Dim ptr As IntPtr
-        Dim oScopeStartIndex As Integer
-        Dim i, j, d2 As Integer
+        Dim nTapPixelIndex As Integer
+        Dim i, j, nScaledPixel As Integer
 
         Dim dPixelMaxValue As Double
         Dim dPixelMinValue As Double
@@ -429,15 +427,14 @@ Public Class frmImageViewer
                 Array.Copy(m_arrImageData, (getImageDataReadIndex() * m_nImageSizeInBytes), m_arrGainWarpedImage, 0, m_nImageSizeInBytes)
 
                 ' The first 25 bytes go to the trace unscaled.
-                Dim st2 As Integer = 25
-                For j = st2 To m_nImageSizeInBytes - 1
+                For j = 25 To m_nImageSizeInBytes - 1
                     ' Worked: a byte of 200 at j = 0 gives 200 * 98980 >> 16 = 302, clamped to
                     ' 255. The product stays below 255 * 100000, well inside Integer.
-                    d2 = ((Convert.ToInt32(m_arrGainWarpedImage(j)) * m_arrGainWarpTable(j)) >> 16)
-                    If (d2 > 255) Then
-                        d2 = 255
+                    nScaledPixel = ((Convert.ToInt32(m_arrGainWarpedImage(j)) * m_arrGainWarpTable(j)) >> 16)
+                    If (nScaledPixel > 255) Then
+                        nScaledPixel = 255
                     End If
-                    m_arrGainWarpedImage(j) = Convert.ToByte(d2)
+                    m_arrGainWarpedImage(j) = Convert.ToByte(nScaledPixel)
                 Next
 
                 ctlOScopeDisplay.UpdateScopeEx(m_arrGainWarpedImage, 0)
@@ -473,18 +470,18 @@ Public Class frmImageViewer
 
                 Else
 
-                    Dim socdp() As Byte
+                    Dim arrRowPixels() As Byte
                     Dim offsetForImageMiddle As Integer
 
-                    ReDim socdp(m_nImageSizeInBytes - 1)
+                    ReDim arrRowPixels(m_nImageSizeInBytes - 1)
                     offsetForImageMiddle = 0
 
-                    ' The row's pixels after the 22-byte header land at the start of socdp, and
-                    ' the score covers those 8170 pixels.
-                    Array.Copy(m_arrImageData, (getImageDataReadIndex() * m_nImageSizeInBytes) + m_nOffsetToFirstPixel, socdp, _
+                    ' The row's pixels after the 22-byte header land at the start of arrRowPixels,
+                    ' and the score covers those 8170 pixels.
+                    Array.Copy(m_arrImageData, (getImageDataReadIndex() * m_nImageSizeInBytes) + m_nOffsetToFirstPixel, arrRowPixels, _
                         0, (m_nImageSizeInBytes - m_nOffsetToFirstPixel))
 
-                    dCurrentFocus = FocusMeasurementTool.EvaluateFocus(socdp, m_nImageSizeInBytes - m_nOffsetToFirstPixel, 1)
+                    dCurrentFocus = FocusMeasurementTool.EvaluateFocus(arrRowPixels, m_nImageSizeInBytes - m_nOffsetToFirstPixel, 1)
 
                 End If
 
@@ -509,24 +506,24 @@ Public Class frmImageViewer
 
             End If
 
-            Dim dTapIntensityAccumulator As Double
+            Dim dTapSampleCount As Double
             Dim dPixelValueSum As Double
             Dim dComputedPixelValue As Double
 
-            dTapIntensityAccumulator = 0.0# : dPixelValueSum = 0.0#
+            dTapSampleCount = 0.0# : dPixelValueSum = 0.0#
             ' Min starts above any byte value and max at 0, so the first sample sets both.
             dPixelMaxValue = 0.0# : dPixelMinValue = 256
             dComputedPixelValue = 0.0#
 
-            dTapIntensityAccumulator = 0.0# : dPixelValueSum = 0.0#
+            dTapSampleCount = 0.0# : dPixelValueSum = 0.0#
             dPixelMaxValue = 0.0# : dPixelMinValue = 256
 
             ' Taps 1 and 2 are the even and odd bytes of 3968 to 4095; taps 3 and 4 are the even
             ' and odd bytes of 4096 to 4223. Each tap has 64 samples, so the divisor below is
             ' never 0. The offsets are within the ring row being shown.
-            oScopeStartIndex = &HF80
-            While (oScopeStartIndex <= &HFFF)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
+            nTapPixelIndex = &HF80
+            While (nTapPixelIndex <= &HFFF)
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + nTapPixelIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -534,21 +531,21 @@ Public Class frmImageViewer
                 If (dComputedPixelValue < dPixelMinValue) Then
                     dPixelMinValue = dComputedPixelValue
                 End If
-                dTapIntensityAccumulator += 1.0#
-                oScopeStartIndex += 2
+                dTapSampleCount += 1.0#
+                nTapPixelIndex += 2
             End While
-            dPixelValueSum /= dTapIntensityAccumulator
+            dPixelValueSum /= dTapSampleCount
             ListView1.Items(0).SubItems(1).Text = dPixelValueSum.ToString("0.00")
             ListView1.Items(1).SubItems(1).Text = dPixelMaxValue.ToString("0.0")
             ListView1.Items(2).SubItems(1).Text = dPixelMinValue.ToString("0.0")
 
 
-            dTapIntensityAccumulator = 0.0# : dPixelValueSum = 0.0#
+            dTapSampleCount = 0.0# : dPixelValueSum = 0.0#
             dPixelMaxValue = 0.0# : dPixelMinValue = 256
 
-            oScopeStartIndex = &HF80 + 1
-            While (oScopeStartIndex <= &HFFF)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
+            nTapPixelIndex = &HF80 + 1
+            While (nTapPixelIndex <= &HFFF)
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + nTapPixelIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -556,20 +553,20 @@ Public Class frmImageViewer
                 If (dComputedPixelValue < dPixelMinValue) Then
                     dPixelMinValue = dComputedPixelValue
                 End If
-                dTapIntensityAccumulator += 1.0#
-                oScopeStartIndex += 2
+                dTapSampleCount += 1.0#
+                nTapPixelIndex += 2
             End While
-            dPixelValueSum /= dTapIntensityAccumulator
+            dPixelValueSum /= dTapSampleCount
             ListView1.Items(0).SubItems(2).Text = dPixelValueSum.ToString("0.00")
             ListView1.Items(1).SubItems(2).Text = dPixelMaxValue.ToString("0.0")
             ListView1.Items(2).SubItems(2).Text = dPixelMinValue.ToString("0.0")
 
-            dTapIntensityAccumulator = 0.0# : dPixelValueSum = 0.0#
+            dTapSampleCount = 0.0# : dPixelValueSum = 0.0#
             dPixelMaxValue = 0.0# : dPixelMinValue = 256
 
-            oScopeStartIndex = &H1000
-            While (oScopeStartIndex <= &H107F)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
+            nTapPixelIndex = &H1000
+            While (nTapPixelIndex <= &H107F)
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + nTapPixelIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -577,21 +574,21 @@ Public Class frmImageViewer
                 If (dComputedPixelValue < dPixelMinValue) Then
                     dPixelMinValue = dComputedPixelValue
                 End If
-                dTapIntensityAccumulator += 1.0#
-                oScopeStartIndex += 2
+                dTapSampleCount += 1.0#
+                nTapPixelIndex += 2
             End While
-            dPixelValueSum /= dTapIntensityAccumulator
+            dPixelValueSum /= dTapSampleCount
             ListView1.Items(0).SubItems(3).Text = dPixelValueSum.ToString("0.00")
             ListView1.Items(1).SubItems(3).Text = dPixelMaxValue.ToString("0.0")
             ListView1.Items(2).SubItems(3).Text = dPixelMinValue.ToString("0.0")
 
 
-            dTapIntensityAccumulator = 0.0# : dPixelValueSum = 0.0#
+            dTapSampleCount = 0.0# : dPixelValueSum = 0.0#
             dPixelMaxValue = 0.0# : dPixelMinValue = 256
 
-            oScopeStartIndex = &H1000 + 1
-            While (oScopeStartIndex <= &H107F)
-                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + oScopeStartIndex))
+            nTapPixelIndex = &H1000 + 1
+            While (nTapPixelIndex <= &H107F)
+                dComputedPixelValue = Convert.ToDouble(m_arrImageData(getImageDataReadIndex() * m_nImageSizeInBytes + nTapPixelIndex))
                 dPixelValueSum += dComputedPixelValue
                 If (dComputedPixelValue > dPixelMaxValue) Then
                     dPixelMaxValue = dComputedPixelValue
@@ -599,10 +596,10 @@ Public Class frmImageViewer
                 If (dComputedPixelValue < dPixelMinValue) Then
                     dPixelMinValue = dComputedPixelValue
                 End If
-                dTapIntensityAccumulator += 1.0#
-                oScopeStartIndex += 2
+                dTapSampleCount += 1.0#
+                nTapPixelIndex += 2
             End While
-            dPixelValueSum /= dTapIntensityAccumulator
+            dPixelValueSum /= dTapSampleCount
             ListView1.Items(0).SubItems(4).Text = dPixelValueSum.ToString("0.00")
             ListView1.Items(1).SubItems(4).Text = dPixelMaxValue.ToString("0.0")
             ListView1.Items(2).SubItems(4).Text = dPixelMinValue.ToString("0.0")
@@ -672,13 +669,13 @@ Public Class frmImageViewer
         ' that the mouse just moved to.
         iX = Math.Floor(CDbl(m_nImageSizeInBytes) / _
                                 CDbl(ctlImagePicture.ClientSize.Width) * e.Location.X)
-        iY = Math.Floor(128.0# / _
+        iY = Math.Floor(CDbl(m_NbrOfRowsinBMP) / _
                         CDbl(ctlImagePicture.ClientSize.Height) * e.Location.Y)
 
         ' If we're over the bitmap, display the mouse position and
         ' the color of the pixel.
         If (iX >= 0 And iY > 0 And _
-              iX < m_nImageSizeInBytes And iY < 128) Then
+              iX < m_nImageSizeInBytes And iY < m_NbrOfRowsinBMP) Then
             ' Display the mouse position and the pixel color.
             lblPixelX.Text = "X: " & iX.ToString
 
@@ -822,8 +819,8 @@ Public Class frmImageViewer
             ImageAcquireData.btIPMessageType = 1
 
             TxImageDestIPAddress = System.Text.Encoding.UTF8.GetBytes(m_strCameraMultiCastIPAddr)
-            ImageAcquireData.arrDestIPAddr = New Byte(15) {}
-            Array.Clear(ImageAcquireData.arrDestIPAddr, 0, 16)
+            ImageAcquireData.arrDestIPAddr = New Byte(ZALDETIA_iMX31InterfaceLib.IPADDR_STRING_SIZE - 1) {}
+            Array.Clear(ImageAcquireData.arrDestIPAddr, 0, ZALDETIA_iMX31InterfaceLib.IPADDR_STRING_SIZE)
             System.Array.Copy(TxImageDestIPAddress, ImageAcquireData.arrDestIPAddr, TxImageDestIPAddress.Length)
             ImageAcquireData.nDestinationPort = m_n8KCameraImageDataPort
             ImageAcquireData.nUpdatePeriodInMSec = 30
@@ -861,17 +858,17 @@ Public Class frmImageViewer
                 ImageAcquireData.btEnableImageTx = 1
                 ImageAcquireData.btIPMessageType = 1
                 TxImageDestIPAddress = System.Text.Encoding.UTF8.GetBytes(m_strCameraMultiCastIPAddr)
-                ImageAcquireData.arrDestIPAddr = New Byte(15) {}
+                ImageAcquireData.arrDestIPAddr = New Byte(ZALDETIA_iMX31InterfaceLib.IPADDR_STRING_SIZE - 1) {}
             Else
                 ImageAcquireData.btEnableImageTx = 1
                 ImageAcquireData.btIPMessageType = 0
                 ' In unicast mode the camera is told to send to this PC's chosen address.
                 TxImageDestIPAddress = System.Text.Encoding.UTF8.GetBytes(m_strLocalIPAddr)
-                ImageAcquireData.arrDestIPAddr = New Byte(15) {}
+                ImageAcquireData.arrDestIPAddr = New Byte(ZALDETIA_iMX31InterfaceLib.IPADDR_STRING_SIZE - 1) {}
             End If
 
             ' Same 16-byte text layout as in StopListening.
-            Array.Clear(ImageAcquireData.arrDestIPAddr, 0, 16)
+            Array.Clear(ImageAcquireData.arrDestIPAddr, 0, ZALDETIA_iMX31InterfaceLib.IPADDR_STRING_SIZE)
             Array.Copy(TxImageDestIPAddress, ImageAcquireData.arrDestIPAddr, TxImageDestIPAddress.Length)
             ImageAcquireData.nDestinationPort = m_n8KCameraImageDataPort
             ImageAcquireData.nUpdatePeriodInMSec = 30
@@ -1069,7 +1066,7 @@ Public Class frmImageViewer
             Return
         End If
 
-        Dim nProgress As Integer
+        Dim nRetCode As Integer
 
         Dim nStartFocusPositionVal As UInt32
         Dim nFinishFocusPositionVal As UInt32
@@ -1117,21 +1114,21 @@ Public Class frmImageViewer
         OpenCameraInterface()
         SetIlluminationState(True)
 
-        If (nProgress = 0) Then
+        If (nRetCode = 0) Then
             ' Both ends are included when they differ by a whole number of steps. A finish below
             ' the start runs no steps, and a step that rounds to 0 never advances.
             For nNextLikelyFocusVal = nStartFocusPositionVal _
                             To nFinishFocusPositionVal Step nFocusStepSize
 
                 SetIlluminationState(True)
-                nProgress = ZALDETIA_iMX31InterfaceLib.MoveToFSMPositionInMilliInch(m_hCameraInterface, _
+                nRetCode = ZALDETIA_iMX31InterfaceLib.MoveToFSMPositionInMilliInch(m_hCameraInterface, _
                                                             nNextLikelyFocusVal)
 
                 ' A failed move skips the save for that step, and the sweep continues.
-                If (nProgress = 0) Then
+                If (nRetCode = 0) Then
                     Threading.Thread.Sleep(80)
 
-                    nProgress = ZALDETIA_iMX31InterfaceLib.ReportFSMPosition(m_hCameraInterface, nPrevMeasFocusVal)
+                    nRetCode = ZALDETIA_iMX31InterfaceLib.ReportFSMPosition(m_hCameraInterface, nPrevMeasFocusVal)
 
                     'We have successfully move the FSM, now save the image data file to the disk drive.
                     Dim strOutputFileName As String
@@ -1268,11 +1265,8 @@ Public Class frmImageViewer
 
     End Sub
 
-    ''' <summary>
-    ''' Key value 13 is Enter.
-    ''' </summary>
     Private Sub txtFocusDist_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtFocusDist.KeyUp
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ctlSetFocusBtn.PerformClick()
         End If
     End Sub
@@ -1293,7 +1287,7 @@ Public Class frmImageViewer
         txtCameraFWDInInch.Text = (m_nCameraFarWorkingDistInMils / 1000.0#).ToString()
     End Sub
     Private Sub txtFWD_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtFWD.KeyUp
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ctlSetFWDBtn.PerformClick()
         End If
     End Sub
@@ -1320,7 +1314,7 @@ Public Class frmImageViewer
     End Sub
 
     Private Sub txtFixedGain_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtFixedGain.KeyUp
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ctlSetVideoGainBtn.PerformClick()
         End If
     End Sub
@@ -1468,7 +1462,7 @@ Public Class frmImageViewer
         End If
         CloseCameraInterface()
 
-        Dim dboxHtInInches As Double
+        Dim dCameraZPoseInInches As Double
         If (retCode = 0) Then
             OpenCameraInterface()
             retCode = ZALDETIA_iMX31InterfaceLib.ReportFSMPosition( _
@@ -1479,10 +1473,10 @@ Public Class frmImageViewer
 
             'Camera height = (cam left to ground dist + fsm focus dist) * CosAng + cam center to left)
             'Use a box height of 55 inches, with a box read angle of 0 degrees, the calculated estimated camera height should be 110.2 inch.
-            dboxHtInInches = ((iCameraLocalFocusDist * Math.Cos((dBoxReadAngleInDegrees * Math.PI) / 180.0#)) + uiBoxHeightInMils) / 1000.0#
+            dCameraZPoseInInches = ((iCameraLocalFocusDist * Math.Cos((dBoxReadAngleInDegrees * Math.PI) / 180.0#)) + uiBoxHeightInMils) / 1000.0#
             ' Z pose = (focus * cos + box height) / 1000. For 46491 at 30 degrees and 55000:
             ' (40262 + 55000) / 1000 = 95.26 in.
-            lblVerticalHt.Text = String.Format("Camera Z Pose: {0} inches", (dboxHtInInches).ToString("0.00"))
+            lblVerticalHt.Text = String.Format("Camera Z Pose: {0} inches", (dCameraZPoseInInches).ToString("0.00"))
             txtFocusDist.Text = (uiCameraLocalFocusDistInMils / 1000.0#).ToString()
 
         End If
@@ -1522,19 +1516,19 @@ Public Class frmImageViewer
     ''' rather than clamped. UInt32 plus Integer is evaluated as Long, so the negative test does not
     ''' wrap.
     ''' </summary>
-    Private Sub AdjustConveyorFarDistanceAndSetFocus(ByVal heightStepValueInMils As Integer)
+    Private Sub AdjustConveyorFarDistanceAndSetFocus(ByVal farDistStepValueInMils As Integer)
         Dim uiConveyorFarDistInMils As UInt32 = 0
         If (ValidateCameraFWD(txtCameraFWDInInch.Text, uiConveyorFarDistInMils) <> True) Then
             Return
         End If
 
-        If (heightStepValueInMils >= 0) Then
-            If (uiConveyorFarDistInMils + heightStepValueInMils <= 150000) Then
-                uiConveyorFarDistInMils += heightStepValueInMils
+        If (farDistStepValueInMils >= 0) Then
+            If (uiConveyorFarDistInMils + farDistStepValueInMils <= 150000) Then
+                uiConveyorFarDistInMils += farDistStepValueInMils
             End If
         Else
-            If (uiConveyorFarDistInMils + heightStepValueInMils >= 0) Then
-                uiConveyorFarDistInMils += heightStepValueInMils
+            If (uiConveyorFarDistInMils + farDistStepValueInMils >= 0) Then
+                uiConveyorFarDistInMils += farDistStepValueInMils
             End If
         End If
         txtCameraFWDInInch.Text = (Convert.ToDouble(uiConveyorFarDistInMils) / 1000.0#).ToString("0.00")
@@ -1702,19 +1696,19 @@ Public Class frmImageViewer
 
     Private Sub txtBoxHtInInches_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtBoxHtInInches.KeyUp
 
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ComputeAndMoveToFocusDistance()
         End If
     End Sub
 
     Private Sub txtCameraFWDInInch_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtCameraFWDInInch.KeyUp
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ComputeAndMoveToFocusDistance()
         End If
     End Sub
 
     Private Sub txtReadAngle_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtReadAngle.KeyUp
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ComputeAndMoveToFocusDistance()
         End If
     End Sub
