@@ -68,10 +68,8 @@ Public Class ZoomWindowDialog
             ' inside the image. At 2x with 2048 bytes the list is 512, 1024 and 1536.
             Dim nMaxCount As Integer = CType(m_nImageSizeInBytes / zoomWindowHalfSize - 1, Integer)
             Dim ii As Integer
-            Dim ctr As Integer
             For ii = 1 To nMaxCount
-                ctr = zoomWindowHalfSize * ii
-                ctlZoomWndCenter.Items.Add(ctr.ToString)
+                ctlZoomWndCenter.Items.Add((zoomWindowHalfSize * ii).ToString)
             Next ii
             ctlZoomWndCenter.SelectedIndex = 0
         End If
