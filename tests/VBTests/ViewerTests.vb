@@ -22,7 +22,7 @@ Public Class ViewerTests
         Run(form, "ctlImagePicture_Invalidated", Nothing, Nothing)
     End Sub
 
-    ' Jobs 12, 13 and 15: a row sent to the PC's address lands in the ring, and Stop (Dispose) ends
+    ' A row sent to the PC's address lands in the ring, and Stop (Dispose) ends
     ' the listening thread and frees the port for the next Listen.
     <Fact>
     Public Sub ListenerPutsRowsInRingAndStopFreesThePort()
@@ -49,7 +49,7 @@ Public Class ViewerTests
         End Using
     End Sub
 
-    ' Job 13: Save Image writes the picture and the newest row as <name>_scan.csv in the chosen folder.
+    ' Save Image writes the picture and the newest row as <name>_scan.csv in the chosen folder.
     <Fact>
     Public Sub SaveImageWritesPngAndScanCsvWhereChosen()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "vbtests_" & Guid.NewGuid().ToString("N"))
@@ -66,7 +66,7 @@ Public Class ViewerTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Job 13: Create Histogram, with the file chosen in its dialog, writes <name>_histo.csv beside it.
+    ' Create Histogram, with the file chosen in its dialog, writes <name>_histo.csv beside it.
     <Fact>
     Public Sub CreateHistogramWritesPercentPerValue()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "vbtests_" & Guid.NewGuid().ToString("N"))
@@ -104,7 +104,7 @@ Public Class ViewerTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Job 14: the zoom dialog's window (8x around pixel 3584 gives 3072 to 4095) is what the trace shows.
+    ' The zoom dialog's window (8x around pixel 3584 gives 3072 to 4095) is what the trace shows.
     <Fact>
     Public Sub ZoomWindowIsDrawnAcrossTheTrace()
         Dim dlg As New ZoomWindowDialog(RowBytes)
@@ -133,7 +133,7 @@ Public Class ViewerTests
         End Using
     End Sub
 
-    ' Job 14: Calibrate moves focus to far working distance - box height / cos(angle).
+    ' Calibrate moves focus to far working distance - box height / cos(angle).
     <Fact>
     Public Sub CalibrateSetsFocusFromBoxHeightAndAngle()
         Using form As New frmImageViewer()
@@ -146,7 +146,7 @@ Public Class ViewerTests
         End Using
     End Sub
 
-    ' Rule: the focus score covers the 8170 pixels after the 22-byte header, up to the last one.
+    ' The focus score covers the 8170 pixels after the 22-byte header, up to the last one.
     <Fact>
     Public Sub FocusScoreSkipsHeaderAndKeepsLastPixel()
         Using form As New frmImageViewer()
@@ -161,7 +161,7 @@ Public Class ViewerTests
         End Using
     End Sub
 
-    ' Rule: the tap statistics are taken from the ring row being shown, not from slot 0.
+    ' The tap statistics are taken from the ring row being shown, not from slot 0.
     <Fact>
     Public Sub TapStatisticsUseTheRowShown()
         Using form As New frmImageViewer()
