@@ -81,7 +81,7 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
             this.userSummaryListView = new System.Windows.Forms.ListView();
             this.nameColHdr = new System.Windows.Forms.ColumnHeader();
             this.XOffsetColHdr = new System.Windows.Forms.ColumnHeader();
-            this.farWorkDistColHdr = new System.Windows.Forms.ColumnHeader();
+            this.zPoseColHdr = new System.Windows.Forms.ColumnHeader();
             this.readAngleColHdr = new System.Windows.Forms.ColumnHeader();
             this.lblTachResolution = new System.Windows.Forms.Label();
             this.lblAutoCalScore = new System.Windows.Forms.Label();
@@ -626,7 +626,7 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
             this.userSummaryListView.Columns.AddRange(new System.Windows.Forms.ColumnHeader[] {
             this.nameColHdr,
             this.XOffsetColHdr,
-            this.farWorkDistColHdr,
+            this.zPoseColHdr,
             this.readAngleColHdr});
             this.userSummaryListView.Location = new System.Drawing.Point(29, 237);
             this.userSummaryListView.Name = "userSummaryListView";
@@ -646,11 +646,11 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
             this.XOffsetColHdr.TextAlign = System.Windows.Forms.HorizontalAlignment.Center;
             this.XOffsetColHdr.Width = 140;
             // 
-            // farWorkDistColHdr
+            // zPoseColHdr
             // 
-            this.farWorkDistColHdr.Text = "Z Pose (inch)";
-            this.farWorkDistColHdr.TextAlign = System.Windows.Forms.HorizontalAlignment.Center;
-            this.farWorkDistColHdr.Width = 159;
+            this.zPoseColHdr.Text = "Z Pose (inch)";
+            this.zPoseColHdr.TextAlign = System.Windows.Forms.HorizontalAlignment.Center;
+            this.zPoseColHdr.Width = 159;
             // 
             // readAngleColHdr
             // 
@@ -899,7 +899,7 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
         private System.Windows.Forms.ListView userSummaryListView;
         private System.Windows.Forms.ColumnHeader nameColHdr;
         private System.Windows.Forms.ColumnHeader XOffsetColHdr;
-        private System.Windows.Forms.ColumnHeader farWorkDistColHdr;
+        private System.Windows.Forms.ColumnHeader zPoseColHdr;
         private System.Windows.Forms.ColumnHeader readAngleColHdr;
         private System.Windows.Forms.Label lblTachResolution;
         private AlreRen.ImageAnalyzerCtrl ctlFirstBoxImageViewer;

@@ -18,7 +18,7 @@ namespace ZALDETIA.AV6010.PQIIICameraDiagnosticMsgTypeDLLLayer
             /// <summary>
             /// The marshaller copies exactly 16 bytes, so the array must hold 16 elements.
             /// </summary>
-            [MarshalAs(UnmanagedType.ByValArray, SizeConst = 16)]
+            [MarshalAs(UnmanagedType.ByValArray, SizeConst = IPADDR_STRING_SIZE)]
             public byte[] arrDestIPAddr;
             public UInt32 nDestinationPort;
             public UInt16 nUpdatePeriodInMSec;

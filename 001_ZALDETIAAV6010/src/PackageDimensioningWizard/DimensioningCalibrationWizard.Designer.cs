@@ -1059,7 +1059,7 @@ namespace ZALDETIA.AV6010.PackageDimensioningWizard {
         private int ComputeDimensionScaleFactors(PkgDimensions userDimensions,
             PkgDimensions measuredDimensions,
             out DimensionSystemCorrectionFactors correctionFactor) {
-            int nStatusStatus = 0;
+            int nOutOfToleranceFlags = 0;
 
             correctionFactor = this.m_OriginalSystemCorrectionFactors;  // initialize to prevent compiler errors.
 
@@ -1074,18 +1074,18 @@ namespace ZALDETIA.AV6010.PackageDimensioningWizard {
                     (userDimensions.HeightInUserUnits - measuredDimensions.HeightInUserUnits);
 
                 // status error returns if DPI, LPI, or ZOffset factors is out of expected range.
-                nStatusStatus |= (Math.Abs(correctionFactor.DPIFactor - this.m_OriginalSystemCorrectionFactors.DPIFactor)
+                nOutOfToleranceFlags |= (Math.Abs(correctionFactor.DPIFactor - this.m_OriginalSystemCorrectionFactors.DPIFactor)
                     > m_dScaleFactorMaxRatioChange) ? 0x1 : 0;
-                nStatusStatus |= (Math.Abs(correctionFactor.LPIFactor - this.m_OriginalSystemCorrectionFactors.LPIFactor)
+                nOutOfToleranceFlags |= (Math.Abs(correctionFactor.LPIFactor - this.m_OriginalSystemCorrectionFactors.LPIFactor)
                     > m_dScaleFactorMaxRatioChange) ? 0x2 : 0;
-                nStatusStatus |= (Math.Abs(correctionFactor.RangerZPose - this.m_OriginalSystemCorrectionFactors.RangerZPose)
+                nOutOfToleranceFlags |= (Math.Abs(correctionFactor.RangerZPose - this.m_OriginalSystemCorrectionFactors.RangerZPose)
                     > m_dRangerZFactorMaxChangeInUserUnits) ? 0x4 : 0;
             }
             catch {
-                nStatusStatus = 0x07;
+                nOutOfToleranceFlags = 0x07;
             }
             
-            return nStatusStatus;
+            return nOutOfToleranceFlags;
         }
 
         private string CreateScaleFactorsWarningMessage(int nFactorsStatus) {

@@ -478,9 +478,8 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
             PkgDimResultsMsgProgressEventArgs eventArgs = null;
             Exception exception = null;
 
-            // bOperationAttempts holds the cancelled state. It is taken once here and again on
-            // each poll pass.
-            bool bOperationAttempts = asyncOp != null ? TaskCancelled(asyncOp.UserSuppliedState) : false;
+            // The cancelled state is taken once here and again on each poll pass.
+            bool bCancelled = asyncOp != null ? TaskCancelled(asyncOp.UserSuppliedState) : false;
             Tunnel hTunnel = m_InputParams.m_hTunnel;
             string strMsg = string.Empty;
             System.DateTime dtStart = System.DateTime.Now;
@@ -490,7 +489,7 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
 
             System.TimeSpan dtElapsed;
             UdpClient server = null;
-            IPEndPoint localEndpoint = null;
+            IPEndPoint remoteEndpoint = null;
             try
             {
                 IPAddress localAddr = IPAddress.Parse(hTunnel.strLocalIPAddress);
@@ -507,7 +506,7 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                 server.JoinMulticastGroup(addr, localAddr);
                 // Receive overwrites this endpoint with the sender's address. Its starting value
                 // only supplies the ref argument.
-                localEndpoint = new IPEndPoint(addr, m_nBarcodeResultsMessagePort);
+                remoteEndpoint = new IPEndPoint(addr, m_nBarcodeResultsMessagePort);
 
                 bool OperationDone = false;
 
@@ -550,7 +549,7 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                     // the timeout and the cancel flag every 200 ms.
                     if (server.Available > 0)
                     {
-                        Byte[] data = server.Receive(ref localEndpoint);
+                        Byte[] data = server.Receive(ref remoteEndpoint);
 
                         // Only datagrams longer than 27 bytes are parsed, because the type field
                         // sits at bytes 13-14, the length field at bytes 25-26 and the payload
@@ -662,9 +661,9 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                             // A task counts as cancelled once its ID is gone from
                             // userStateLifetime. CancelAsync removes it, and this pass then
                             // records AbortedByUser.
-                            bOperationAttempts = TaskCancelled(asyncOp.UserSuppliedState);
+                            bCancelled = TaskCancelled(asyncOp.UserSuppliedState);
 
-                            if (bOperationAttempts == false)
+                            if (bCancelled == false)
                             {
                                 strMsg = "Waiting to receive a package dimension message from Tunnel.";
                                 eventArgs = new PkgDimResultsMsgProgressEventArgs(0, strMsg,
@@ -713,7 +712,7 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                 if (server != null)
                     server.Close();
                 server = null;
-                localEndpoint = null;
+                remoteEndpoint = null;
 
                 // Without an AsyncOperation, which is a direct synchronous call, no completion
                 // event is raised. The caller then reads the results and the error collection

@@ -257,11 +257,11 @@ namespace ZALDETIA.AV6010.RangerDataDisplay
                     // px/mil, so offset 0 sits 275 px right of graphingRect.X and -25000 sits on
                     // its left edge.
                     int xOffset = Convert.ToInt32(Math.Floor((m_arrCodeWordYOffset[x] + maxYOffsetInMilliInch) * horzScaleMilliInchToPixel)) + graphingRect.X;
-                    int hMM = Convert.ToInt32(Math.Floor(m_arrCodeWordHeight[x] * vertScaleMilliInchToPixel));
+                    int nBarHeightInPixels = Convert.ToInt32(Math.Floor(m_arrCodeWordHeight[x] * vertScaleMilliInchToPixel));
 
                     // Bars start on the bottom edge and rise by the scaled height, because screen
                     // Y increases downward.
-                    g.DrawLine(blackPen, xOffset, graphingRect.Height, xOffset, graphingRect.Height - hMM);
+                    g.DrawLine(blackPen, xOffset, graphingRect.Height, xOffset, graphingRect.Height - nBarHeightInPixels);
 
                     // If we are hovering the mouse, check for a code word whose Y offset value lies within a 
                     // quarter inch of our pointer. Being exact on the Y offset is not as important as the

@@ -1193,13 +1193,13 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
         /// </summary>
         private bool CheckAllUserEnteredSummaryDataIsValid()
         {
-            bool bRetIsReadAngleDataIsValid = true;
+            bool bRetAllSummaryDataIsValid = true;
 
-            bRetIsReadAngleDataIsValid = CheckUserEnteredXScanOffsetDataIsValid() ? bRetIsReadAngleDataIsValid : false;
-            bRetIsReadAngleDataIsValid = CheckUserEnteredFarFocusDataIsValid() ? bRetIsReadAngleDataIsValid : false;
-            bRetIsReadAngleDataIsValid = CheckUserEnteredReadAngleDataIsValid() ? bRetIsReadAngleDataIsValid : false;
+            bRetAllSummaryDataIsValid = CheckUserEnteredXScanOffsetDataIsValid() ? bRetAllSummaryDataIsValid : false;
+            bRetAllSummaryDataIsValid = CheckUserEnteredFarFocusDataIsValid() ? bRetAllSummaryDataIsValid : false;
+            bRetAllSummaryDataIsValid = CheckUserEnteredReadAngleDataIsValid() ? bRetAllSummaryDataIsValid : false;
 
-            return bRetIsReadAngleDataIsValid;
+            return bRetAllSummaryDataIsValid;
         }
 
         private void CameraSummaryWizPg_CloseFromNext(object sender, PageEventArgs e)

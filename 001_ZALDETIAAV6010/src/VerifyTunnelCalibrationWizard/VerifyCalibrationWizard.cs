@@ -383,7 +383,7 @@ namespace ZALDETIA.AV6010.VerifyTunnelCalibrationWizard
         /// </summary>
         private bool SetImagePlayMode(bool bEnableImageDisplayPlayMode)
         {
-            bool bStatus = m_bBoxImageDisplayPlayEnabled;
+            bool bOldPlayMode = m_bBoxImageDisplayPlayEnabled;
             m_bBoxImageDisplayPlayEnabled  = bEnableImageDisplayPlayMode;
             if (m_bBoxImageDisplayPlayEnabled)
             {
@@ -398,7 +398,7 @@ namespace ZALDETIA.AV6010.VerifyTunnelCalibrationWizard
                 btnResume.Enabled = true;
                 btnPause.Enabled = false;
             }
-            return bStatus;
+            return bOldPlayMode;
         }
         #endregion
 
