@@ -1422,11 +1422,11 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
             // The tachometer scale factor is the same measured over name-plate ratio applied to X
             // on the summary page.
             m_hTunnel.getConveyor.TachometerScaleFactor = m_AutoCalibrationResults.m_dTachResolutionInInches / m_hTunnel.getConveyor.TachometerNamePlateResolutionInCountsPerInch;
-            //save all parameters computed with an update to the xmpParameter file.
+            //save all parameters computed with an update to the XML parameter file.
             if ((nStatus == 0) && (m_bAutoCalUtilityDataValid == true))
             {
-                Tunnel.SaveXMPParameterToTunnelCommand aSaveXMPCommand = new Tunnel.SaveXMPParameterToTunnelCommand(m_hRanger.Tunnel);
-                aSaveXMPCommand.Execute();
+                Tunnel.SaveXMLParameterToTunnelCommand aSaveXMLCommand = new Tunnel.SaveXMLParameterToTunnelCommand(m_hRanger.Tunnel);
+                aSaveXMLCommand.Execute();
             }
         }
 

@@ -808,7 +808,7 @@ namespace ZALDETIA.AV6010.InstallApp
                     // Answering No closes without saving and discards the local changes.
                     if (result == DialogResult.Yes)
                     {
-                        Tunnel.SaveXMPParameterToTunnelCommand saveParameterHandler = new Tunnel.SaveXMPParameterToTunnelCommand(m_hTunnel);
+                        Tunnel.SaveXMLParameterToTunnelCommand saveParameterHandler = new Tunnel.SaveXMLParameterToTunnelCommand(m_hTunnel);
                         saveParameterHandler.Execute();
                     }
                     else if (result == DialogResult.Cancel)
@@ -1104,7 +1104,7 @@ namespace ZALDETIA.AV6010.InstallApp
         {
             if (AV6010_MessageBox("Update system with local parameter file?", MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
-                Tunnel.SaveXMPParameterToTunnelCommand saveParameterHandler = new Tunnel.SaveXMPParameterToTunnelCommand(m_hTunnel);
+                Tunnel.SaveXMLParameterToTunnelCommand saveParameterHandler = new Tunnel.SaveXMLParameterToTunnelCommand(m_hTunnel);
                 saveParameterHandler.Execute();
             }
         }

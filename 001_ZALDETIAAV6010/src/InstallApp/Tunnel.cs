@@ -1217,8 +1217,8 @@ namespace ZALDETIA.AV6010.InstallApp
                                 // Execute refreshes every component into the document again, saves
                                 // it to disk and uploads it. On failure it leaves the save flag
                                 // set.
-                                SaveXMPParameterToTunnelCommand saveXMPParameterToTunnelCommand = new SaveXMPParameterToTunnelCommand(this);
-                                saveXMPParameterToTunnelCommand.Execute();
+                                SaveXMLParameterToTunnelCommand saveXMLParameterToTunnelCommand = new SaveXMLParameterToTunnelCommand(this);
+                                saveXMLParameterToTunnelCommand.Execute();
                             }
 
                             //Check for problems with tunnel parameter settings
@@ -1627,14 +1627,14 @@ namespace ZALDETIA.AV6010.InstallApp
         /// Saves the document to disk, then uploads it on a pool thread while a modal progress form
         /// is shown. The callback closes the form and stores the result that Execute returns.
         /// </summary>
-        public class SaveXMPParameterToTunnelCommand
+        public class SaveXMLParameterToTunnelCommand
         {
             private delegate int paramSaveDelegate(string strLocalXMLParameterFileWithPath, string strServerTunnelParameterFileName);
             private Tunnel m_hTunnel;
             private int m_nFTPPutCompleteStatus;
             private OperationShowProgressForm paramSaveForm;
 
-            public SaveXMPParameterToTunnelCommand(Tunnel hTunnel)
+            public SaveXMLParameterToTunnelCommand(Tunnel hTunnel)
             {
                 m_hTunnel = hTunnel;
                 m_nFTPPutCompleteStatus = 0;
@@ -1772,7 +1772,7 @@ namespace ZALDETIA.AV6010.InstallApp
                     AV6010Install.AV6010_ErrorMessageBox("Caught execption during tunnel parameter save.  Cause: " + e.ToString());
                 }
             }
-        } // End Class SaveXMPParameterToTunnelCommand
+        } // End Class SaveXMLParameterToTunnelCommand
 
         /// <summary>
         /// Outside simulation, every camera must have received an address from a heartbeat before

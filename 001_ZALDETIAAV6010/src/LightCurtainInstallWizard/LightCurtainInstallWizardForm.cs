@@ -518,8 +518,8 @@ namespace ZALDETIA.AV6010.LightCurtainInstallWizard
 			// saving to the tunnel fails.
 			MainForm.addInfoMessage(message);
 
-			// update XMP
-			Tunnel.SaveXMPParameterToTunnelCommand saveParam = new Tunnel.SaveXMPParameterToTunnelCommand(m_hMainForm.Tunnel);
+			// update XML
+			Tunnel.SaveXMLParameterToTunnelCommand saveParam = new Tunnel.SaveXMLParameterToTunnelCommand(m_hMainForm.Tunnel);
 			// Sends the updated light curtain parameters to the tunnel after the model has been
 			// changed above.
 			saveParam.Execute();

@@ -1308,7 +1308,7 @@ namespace ZALDETIA.AV6010.PackageDimensioningWizard {
             MainForm.addInfoMessage(strMsg);
 
             // Store the computed results to tunnel memory
-            Tunnel.SaveXMPParameterToTunnelCommand hCommand = new Tunnel.SaveXMPParameterToTunnelCommand(m_hTunnel);
+            Tunnel.SaveXMLParameterToTunnelCommand hCommand = new Tunnel.SaveXMLParameterToTunnelCommand(m_hTunnel);
             hCommand.Execute();
         }
     }

@@ -416,7 +416,7 @@ namespace ZALDETIA.AV6010.PhotoeyeInstallWizard
                                        m_hPhotoeye.PackagePresentActiveLevel.ToString());
             MainForm.addInfoMessage(sMsg);
             // save these params to the tunnel
-            Tunnel.SaveXMPParameterToTunnelCommand saveCommand = new Tunnel.SaveXMPParameterToTunnelCommand(m_hMainForm.Tunnel);
+            Tunnel.SaveXMLParameterToTunnelCommand saveCommand = new Tunnel.SaveXMLParameterToTunnelCommand(m_hMainForm.Tunnel);
             saveCommand.Execute();
 
 

@@ -394,7 +394,7 @@ namespace ZALDETIA.AV6010.RangerInstallWizard
                                         m_hRanger.getDevicePose().m_dYaw);
             MainForm.addInfoMessage(sMsg);
             // save these params to the tunnel
-            Tunnel.SaveXMPParameterToTunnelCommand saveCommand = new Tunnel.SaveXMPParameterToTunnelCommand(m_hMainForm.Tunnel);
+            Tunnel.SaveXMLParameterToTunnelCommand saveCommand = new Tunnel.SaveXMLParameterToTunnelCommand(m_hMainForm.Tunnel);
             saveCommand.Execute();
         }
 

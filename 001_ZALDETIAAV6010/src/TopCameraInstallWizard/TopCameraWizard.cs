@@ -1275,7 +1275,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
             m_hCamera.CameraReadOrientationVerified();
 
             // save our data to the tunnel
-            ZALDETIA.AV6010.InstallApp.Tunnel.SaveXMPParameterToTunnelCommand saveOnTunnel = new ZALDETIA.AV6010.InstallApp.Tunnel.SaveXMPParameterToTunnelCommand(m_hCamera.Tunnel);
+            ZALDETIA.AV6010.InstallApp.Tunnel.SaveXMLParameterToTunnelCommand saveOnTunnel = new ZALDETIA.AV6010.InstallApp.Tunnel.SaveXMLParameterToTunnelCommand(m_hCamera.Tunnel);
             // Saves parameters to the tunnel only after the camera pose and orientation flag are
             // updated, so the saved data includes them.
             saveOnTunnel.Execute();
