@@ -1315,8 +1315,7 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
                             arrSubItems[2] = acsr.m_GlobalPose.m_dZ.ToString("0.00");
                             arrSubItems[3] = acsr.m_GlobalPose.m_dPitch.ToString("0.00");            // ready user pitch angle returned from AutoCalibUtility
 
-                            ListViewItem anItem = new ListViewItem(arrSubItems);
-                            userSummaryListView.Items.Add(anItem);
+                            userSummaryListView.Items.Add(new ListViewItem(arrSubItems));
 
                             // verify and warn if calibration solution computed differs from installation config parameters
                             double dXTolerance = Tunnel.ConvertInchToUserUnits(0.5);

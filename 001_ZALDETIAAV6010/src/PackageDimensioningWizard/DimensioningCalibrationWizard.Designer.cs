@@ -1304,8 +1304,7 @@ namespace ZALDETIA.AV6010.PackageDimensioningWizard {
             m_hTunnel.getRanger.updateDevicePose(tempPose);
 
             // Update status in Info page to show factors were assigned to tunnel system.        
-            string strMsg = "Dimension system updated. " + m_WizComputedCorrectionFactors.ToString() + m_strUnitsText;
-            MainForm.addInfoMessage(strMsg);
+            MainForm.addInfoMessage("Dimension system updated. " + m_WizComputedCorrectionFactors.ToString() + m_strUnitsText);
 
             // Store the computed results to tunnel memory
             Tunnel.SaveXMLParameterToTunnelCommand hCommand = new Tunnel.SaveXMLParameterToTunnelCommand(m_hTunnel);

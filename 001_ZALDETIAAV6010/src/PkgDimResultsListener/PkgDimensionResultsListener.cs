@@ -470,8 +470,6 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
             int nCompletionPercent = 0;
             const string c_strFuncHdr = "AV6010 Install -- Receive Package Dimension Results Message";
 
-            string strFunctionHdr = c_strFuncHdr;
-
             //clear tests error collection 
             ResetErrors();
 
@@ -691,7 +689,7 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
                 if (exc.ErrorCode != (int)SocketError.Interrupted)
                 {
                     AV6010Install.AV6010_MessageBox("Caught Socket exception #" + exc.ErrorCode + "\r\n" + exc.ToString(),
-                        strFunctionHdr);
+                        c_strFuncHdr);
                     SetError(eErrorCode.SocketException, exc);
 
                     exception = exc;
@@ -699,7 +697,7 @@ namespace ZALDETIA.AV6010.PkgDimResultsListener
             }
             catch (System.Exception exc)
             {
-                AV6010Install.AV6010_MessageBox("Caught Generic exception.\r\n" + exc.ToString(), strFunctionHdr);
+                AV6010Install.AV6010_MessageBox("Caught Generic exception.\r\n" + exc.ToString(), c_strFuncHdr);
                 SetError(eErrorCode.GenericException, exc);
 
                 exception = exc;

@@ -1038,9 +1038,7 @@ namespace ZALDETIA.AV6010.TopCameraInstallWizard
 
         private void cameraXScanOffsetPictBox_Paint(object sender, PaintEventArgs e)
         {
-            TunnelDevicePose devicePose = m_UpdatedDevicePose;
-
-            m_hCamera.PaintTopCameraPicture(cameraXScanOffsetPictBox, e, Camera.eTopViewPictureType.MeasureXScanOffset, devicePose);
+            m_hCamera.PaintTopCameraPicture(cameraXScanOffsetPictBox, e, Camera.eTopViewPictureType.MeasureXScanOffset, m_UpdatedDevicePose);
         }
 
         /// <summary>
