@@ -459,8 +459,7 @@ namespace AlreRen
                     this.statusStrip1.Items[3].Text = "Tach=" + tachCount.ToString();
                     // DPI arrives in tenths. 3250 shows as "325" and 3255 as "325.5"; 0 shows as
                     // an empty string under "###.#".
-                    double fDpiReal = DPI / 10.0;
-                    this.statusStrip1.Items[4].Text = "DPI=" + fDpiReal.ToString("###.#");
+                    this.statusStrip1.Items[4].Text = "DPI=" + (DPI / 10.0).ToString("###.#");
                     // Shown raw in tenths of an inch, e.g. 300 for 30 inches.
                     this.statusStrip1.Items[5].Text = "Focus=" + focusDistInTenthsInch.ToString();
                     this.statusStrip1.Items[6].Text = "Gain=" + videoGain.ToString();

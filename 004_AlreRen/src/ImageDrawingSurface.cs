@@ -319,8 +319,8 @@ namespace AlreRen
         /// This method "tries" to zoom in/out in 0.9 desimal ratio, but it maybe clipped.
         /// See this.ZoomFactor and this.Origin for resulting values.
         /// </summary>
-        /// <param name="bIncreaseZoom">bIncreaseZoom </param>
-        private void ZoomImage(bool bIncreaseZoom)
+        /// <param name="bZoomOut">True zooms out, false zooms in.</param>
+        private void ZoomImage(bool bZoomOut)
         {
             // View size and center are in image pixels. With an 800-pixel-wide display, zoom 2 and
             // origin X 100, the view is 400 pixels wide and centred at X 300.
@@ -357,7 +357,7 @@ namespace AlreRen
 
             // True multiplies the zoom factor by 0.9 (ZoomOut) and false by 1.1 (ZoomIn).
             // ValidateZoomFactor later holds the result between 0.05 and 32.
-            float newZoomFactor = ZoomFactor * (float)(bIncreaseZoom ? 0.9 : 1.1);
+            float newZoomFactor = ZoomFactor * (float)(bZoomOut ? 0.9 : 1.1);
             // Keeps the old view center at the middle of the display at the new zoom.
             PointF newOrigin = new PointF(
                                 OriginalImageViewCenter.X - m_rcDisplayRect.Width / newZoomFactor / 2,
@@ -625,13 +625,12 @@ namespace AlreRen
                     //
                     // Pan mode.
                     //
-                    Point newPoint = e.Location;
                     // Display movement divided by zoom gives image pixels. Subtracting it from the
                     // origin makes the image follow the cursor.
-                    SizeF sizeInDisplayUnits = new SizeF(
-                                                    (newPoint.X - m_MouseCapturePoint.X) / ZoomFactor,
+                    SizeF dragInImagePixels = new SizeF(
+                                                    (e.Location.X - m_MouseCapturePoint.X) / ZoomFactor,
                                                     (e.Location.Y - m_MouseCapturePoint.Y) / ZoomFactor);
-                    PointF newOrigin = PointF.Subtract(Origin, sizeInDisplayUnits);
+                    PointF newOrigin = PointF.Subtract(Origin, dragInImagePixels);
 
                     // Clamps to 0 first and then to image size minus view size. When the view is
                     // larger than the image, the second clamp gives a negative origin, which the

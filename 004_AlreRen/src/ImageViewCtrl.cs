@@ -202,7 +202,7 @@ namespace AlreRen
         {
             // Image can now change its view scale; need to update scroll bar
 
-            System.Drawing.SizeF szImgSurfaceInPix = (System.Drawing.SizeF)  imageDrawingSurface1.Size;
+            System.Drawing.SizeF szImgSurfaceInPix = imageDrawingSurface1.Size;
             szImgSurfaceInPix.Height /= imageDrawingSurface1.ZoomFactor;
             szImgSurfaceInPix.Width /= imageDrawingSurface1.ZoomFactor;
            
@@ -264,9 +264,8 @@ namespace AlreRen
         {
             // Both bars are read together, so moving one keeps the other axis of the origin
             // unchanged.
-            System.Drawing.PointF ptnew = new System.Drawing.PointF(hScrollBar1.Value, vScrollBar1.Value);
             if (!m_bSkipOriginUpdateInScrollBarValueChange)
-                imageDrawingSurface1.Origin = ptnew;
+                imageDrawingSurface1.Origin = new System.Drawing.PointF(hScrollBar1.Value, vScrollBar1.Value);
         }
 
         // update status message for cursor position in Image
