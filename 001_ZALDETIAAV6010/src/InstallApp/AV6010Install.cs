@@ -968,17 +968,17 @@ namespace ZALDETIA.AV6010.InstallApp
                 {
                     // The help file is looked up next to the executables; if it is missing, no
                     // process is started and the handle stays null.
-                    string strAV630FileName = ApplicationExecutablesDirectoryPath + "\\Axcess_Setup_Software_for_Axiom.chm";
+                    string strHelpFileName = ApplicationExecutablesDirectoryPath + "\\Axcess_Setup_Software_for_Axiom.chm";
 
-                    if (System.IO.File.Exists(strAV630FileName) == false)
+                    if (System.IO.File.Exists(strHelpFileName) == false)
                     {
-                        AV6010_ErrorMessageBox("Error: The help file '" + strAV630FileName + "' does not exist.");
+                        AV6010_ErrorMessageBox("Error: The help file '" + strHelpFileName + "' does not exist.");
                         retVal = -2;
                     }
                     else
                     {
                         m_hAV6010_HelpViewer = new System.Diagnostics.Process();
-                        ProcessStartInfo psi = new ProcessStartInfo("hh.exe", strAV630FileName);
+                        ProcessStartInfo psi = new ProcessStartInfo("hh.exe", strHelpFileName);
                         psi.WindowStyle = ProcessWindowStyle.Normal;
 
                         m_hAV6010_HelpViewer.StartInfo = psi;

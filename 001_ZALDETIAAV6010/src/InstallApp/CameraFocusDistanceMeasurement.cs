@@ -324,15 +324,15 @@ namespace ZALDETIA.AV6010.InstallApp
             // found a general area just before and just after the peak
             
             // interpolate their real X values too their point at 80% of their peak values
-            double pkpost = ((stdevpeak - YValues[prePeak]) * ((XValues[prePeak + 1] - XValues[prePeak]) / (YValues[prePeak + 1] - YValues[prePeak]))) + XValues[prePeak];
+            double pkpre = ((stdevpeak - YValues[prePeak]) * ((XValues[prePeak + 1] - XValues[prePeak]) / (YValues[prePeak + 1] - YValues[prePeak]))) + XValues[prePeak];
             // Interpolates between postPeak and the point after it; the loop limit of
             // nbrOfValidDataPoints - 1 keeps postPeak + 1 inside the valid data.
-            double pkpre = ((stdevpeak - YValues[postPeak]) * ((XValues[postPeak + 1] - XValues[postPeak]) / (YValues[postPeak + 1] - YValues[postPeak]))) + XValues[postPeak];
+            double pkpost = ((stdevpeak - YValues[postPeak]) * ((XValues[postPeak + 1] - XValues[postPeak]) / (YValues[postPeak + 1] - YValues[postPeak]))) + XValues[postPeak];
 
 
             // dump yValue at this X wavelength using a 70-30 weighting
 
-            xValueAtPeak = 0.7 * pkpost + 0.3 * pkpre;
+            xValueAtPeak = 0.7 * pkpre + 0.3 * pkpost;
 
             return nStatus;
         }
@@ -444,8 +444,8 @@ namespace ZALDETIA.AV6010.InstallApp
                 // Least-squares sums over the last nbrOfPointsToFit points at or below prePeak;
                 // with four evenly spaced x values the denominator is never zero.
                 double denomenator = (nbrOfPointsToFit * sumxx - sumx * sumx);
-                double slope = (sumy * sumxx - sumxy * sumx) / denomenator;
-                double yIntercept = (nbrOfPointsToFit * sumxy - sumx * sumy) / denomenator;
+                double preIntercept = (sumy * sumxx - sumxy * sumx) / denomenator;
+                double preSlope = (nbrOfPointsToFit * sumxy - sumx * sumy) / denomenator;
 
                 // SSD on postpeak data
                 sumy = 0;
@@ -464,13 +464,11 @@ namespace ZALDETIA.AV6010.InstallApp
                 }
 
                 denomenator = (nbrOfPointsToFit * sumxx - sumx * sumx);
-                double pslope = (sumy * sumxx - sumxy * sumx) / denomenator;
-                double pyIntercept = (nbrOfPointsToFit * sumxy - sumx * sumy) / denomenator;
+                double postIntercept = (sumy * sumxx - sumxy * sumx) / denomenator;
+                double postSlope = (nbrOfPointsToFit * sumxy - sumx * sumy) / denomenator;
 
-                // Both fit pairs are stored under swapped names: "slope" holds the intercept and
-                // "yIntercept" the slope of the pre-peak line, and the same for the post-peak
-                // line, so this is the x where the two lines cross.
-                double intersect = (pslope - slope) / (yIntercept - pyIntercept);
+                // The x where the pre-peak and post-peak lines cross.
+                double intersect = (postIntercept - preIntercept) / (preSlope - postSlope);
 
                 xValueAtPeak = intersect;
             }

@@ -386,8 +386,8 @@ namespace ZALDETIA.AV6010.InstallApp
             try
             {
                 // <X, Y, Z, Roll, Pitch, Yaw>
-                string strharsedPoseToParse = strPoseToParse.Replace(" ", "");
-                string[] arrPoseTokens = strharsedPoseToParse.Split(new Char[] { ',' });
+                string strPoseWithoutSpaces = strPoseToParse.Replace(" ", "");
+                string[] arrPoseTokens = strPoseWithoutSpaces.Split(new Char[] { ',' });
                 // A pose must contain exactly six comma-separated values. If the count is wrong
                 // nothing is changed and false is returned.
                 if (6 == arrPoseTokens.Length)

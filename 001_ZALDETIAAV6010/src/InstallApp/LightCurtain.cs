@@ -94,10 +94,10 @@ namespace ZALDETIA.AV6010.InstallApp
                 XmlNode systemNode = this.Tunnel.TunnelParameterXMLDoc.DocumentElement[SYSTEM_NODE];
                 if (systemNode != null)
                 {
-                    XmlNode librayNode = systemNode["LightCurtain"];
+                    XmlNode lightCurtainNode = systemNode["LightCurtain"];
 
                     const string OFFSET_ATTR = "Offset";
-                    XmlAttribute offsetAttr = librayNode.Attributes[OFFSET_ATTR];
+                    XmlAttribute offsetAttr = lightCurtainNode.Attributes[OFFSET_ATTR];
                     try
                     {
                         if (bReadParam)
@@ -128,7 +128,7 @@ namespace ZALDETIA.AV6010.InstallApp
                     }
 
                     const string DIST_FROM_PE_ATTR = "Distance_from_PE";
-                    XmlAttribute distFromPEAttr = librayNode.Attributes[DIST_FROM_PE_ATTR];
+                    XmlAttribute distFromPEAttr = lightCurtainNode.Attributes[DIST_FROM_PE_ATTR];
                     try
                     {
                         if (bReadParam)

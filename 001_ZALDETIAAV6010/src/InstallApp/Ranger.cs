@@ -635,13 +635,13 @@ namespace ZALDETIA.AV6010.InstallApp
                     if (udpServer.Available > 0)
                     {
                         //Blocks date until data received (receives all data in transmission)
-                        byte[] strTemp = udpServer.Receive(ref udpEndPoint);  
+                        byte[] arrPacket = udpServer.Receive(ref udpEndPoint);  
 
                         ushort nbrOfCodeWordsFound = 0;
 
                         // Header layout: bytes 0-3 hold the tach count, 4-5 the DOE source, 6-7 a
                         // code-word ID that is parsed but not used, and 8-9 the count.
-                        if (strTemp.Length > 10)
+                        if (arrPacket.Length > 10)
                         {
                             uint uTachCount = 0;
 							int i;
@@ -649,27 +649,27 @@ namespace ZALDETIA.AV6010.InstallApp
 							for (i=0; i<4; ++i)
 							{
 								uTachCount <<= 8;
-								uTachCount += strTemp[i]; 
+								uTachCount += arrPacket[i]; 
 							}
 
-                            ushort uDOESource = strTemp[4];
+                            ushort uDOESource = arrPacket[4];
                             uDOESource <<= 8;
-                            uDOESource += strTemp[5];
+                            uDOESource += arrPacket[5];
 
-                            ushort uCodeWordID = strTemp[6];
+                            ushort uCodeWordID = arrPacket[6];
                             uCodeWordID <<= 8;
-                            uCodeWordID += strTemp[7];
+                            uCodeWordID += arrPacket[7];
 
-                            nbrOfCodeWordsFound = strTemp[8];
+                            nbrOfCodeWordsFound = arrPacket[8];
                             nbrOfCodeWordsFound <<= 8;
-                            nbrOfCodeWordsFound += strTemp[9];
+                            nbrOfCodeWordsFound += arrPacket[9];
 
                             if (nbrOfCodeWordsFound > 0)
                             {
-                                ushort nbrOfVehiclesToProcess = nbrOfCodeWordsFound;
+                                ushort nbrOfCodeWordsToParse = nbrOfCodeWordsFound;
 
-                                if (nbrOfVehiclesToProcess > maxCodeWordIndex)
-                                    nbrOfVehiclesToProcess = maxCodeWordIndex;
+                                if (nbrOfCodeWordsToParse > maxCodeWordIndex)
+                                    nbrOfCodeWordsToParse = maxCodeWordIndex;
 
                                 // Each 16-byte record after the 12-byte header holds the index in
                                 // bytes 0-1, location in 4-7, height in 8-11 and Y offset in
@@ -681,24 +681,24 @@ namespace ZALDETIA.AV6010.InstallApp
                                 // The packet must hold every record it claims. For example, 3
                                 // records need 12 + 3*16 = 60 bytes. A short packet is published
                                 // with a count of 0.
-                                if (strTemp.Length >= (byteIndex + (codeWordByteSize * nbrOfVehiclesToProcess))) 
+                                if (arrPacket.Length >= (byteIndex + (codeWordByteSize * nbrOfCodeWordsToParse))) 
                                 {
-                                    for (int ii=0; ii<nbrOfVehiclesToProcess; ++ii)
+                                    for (int ii=0; ii<nbrOfCodeWordsToParse; ++ii)
                                     {
-                                        arrTmp_CodeWordIndex[ii] = (ushort) (strTemp[byteIndex + 0] << 8);
-                                        arrTmp_CodeWordIndex[ii] += strTemp[byteIndex + 1];
+                                        arrTmp_CodeWordIndex[ii] = (ushort) (arrPacket[byteIndex + 0] << 8);
+                                        arrTmp_CodeWordIndex[ii] += arrPacket[byteIndex + 1];
 
                                         arrTmp_CodeWordLocation[ii] = 0;
                                         for (i=byteIndex+4; i<byteIndex+8; ++i)
                                         {
                                             arrTmp_CodeWordLocation[ii] <<= 8;
-                                            arrTmp_CodeWordLocation[ii] += strTemp[i]; 
+                                            arrTmp_CodeWordLocation[ii] += arrPacket[i]; 
                                         }
                                         arrTmp_CodeWordHeight[ii] = 0;
                                         for (i=byteIndex+8; i<byteIndex+12; ++i)
                                         {
                                             arrTmp_CodeWordHeight[ii] <<= 8;
-                                            arrTmp_CodeWordHeight[ii] += strTemp[i]; 
+                                            arrTmp_CodeWordHeight[ii] += arrPacket[i]; 
                                         }
                                         arrTmp_CodeWordYOffset[ii] = 0;
                                         for (i=byteIndex+12; i<byteIndex+16; ++i)
@@ -706,7 +706,7 @@ namespace ZALDETIA.AV6010.InstallApp
                                             arrTmp_CodeWordYOffset[ii] <<= 8;
                                             // Shifting a signed int assembles two's complement, so
                                             // FF FF FF FF gives -1.
-                                            arrTmp_CodeWordYOffset[ii] += strTemp[i]; 
+                                            arrTmp_CodeWordYOffset[ii] += arrPacket[i]; 
                                         }
                                         byteIndex += codeWordByteSize;
                                     }
@@ -832,14 +832,14 @@ namespace ZALDETIA.AV6010.InstallApp
                     if (udpServer.Available > 0)
                     {
                         //Blocks date until data received (receives all data in transmission)
-                        byte[] strTemp = udpServer.Receive(ref udpEndPoint);  
+                        byte[] arrPacket = udpServer.Receive(ref udpEndPoint);  
 
-                        if (strTemp.Length == 25)
+                        if (arrPacket.Length == 25)
                         {
                             // Layout: byte 0 is the type, 1-4 the tach count, 5-8 the Z height,
                             // 9-12 the left edge, 13-16 the right edge, 17-20 the condition, and
                             // 21-22 the box number. Bytes 23-24 are not read.
-                            byte msgType = strTemp[0];
+                            byte msgType = arrPacket[0];
                             if (msgType == 65)
                             {
                                 uint nbrTach = 0;
@@ -848,13 +848,13 @@ namespace ZALDETIA.AV6010.InstallApp
                                 for (i=1; i<1+4; ++i)
                                 {
                                     nbrTach <<= 8;
-                                    nbrTach += strTemp[i]; 
+                                    nbrTach += arrPacket[i]; 
                                 }
                                 uint ZHeightInMilliInches = 0;
                                 for (i=5; i<5+4; ++i)
                                 {
                                     ZHeightInMilliInches <<= 8;
-                                    ZHeightInMilliInches += strTemp[i]; 
+                                    ZHeightInMilliInches += arrPacket[i]; 
                                 }
                                 // Edges are assembled into signed ints, so a position left of the
                                 // reference can arrive as a negative value.
@@ -862,27 +862,27 @@ namespace ZALDETIA.AV6010.InstallApp
                                 for (i=9; i<9+4; ++i)
                                 {
                                     leftEdgeInMilliInches <<= 8;
-                                    leftEdgeInMilliInches += strTemp[i]; 
+                                    leftEdgeInMilliInches += arrPacket[i]; 
                                 }
                                 int rightEdgeInMilliInches = 0;
                                 for (i=13; i<13+4; ++i)
                                 {
                                     rightEdgeInMilliInches <<= 8;
-                                    rightEdgeInMilliInches += strTemp[i]; 
+                                    rightEdgeInMilliInches += arrPacket[i]; 
                                 }
 
                                 uint ConditionData = 0;
                                 for (i=17; i<17+4; ++i)
                                 {
                                     ConditionData <<= 8;
-                                    ConditionData += strTemp[i]; 
+                                    ConditionData += arrPacket[i]; 
                                 }
 
                                 uint nbrBoxNbr = 0;
                                 for (i=21; i<21+2; ++i)
                                 {
                                     nbrBoxNbr <<= 8;
-                                    nbrBoxNbr += strTemp[i]; 
+                                    nbrBoxNbr += arrPacket[i]; 
                                 }
                             
                                 // The box number and condition are not stored for

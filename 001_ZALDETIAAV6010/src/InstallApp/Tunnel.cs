@@ -1057,8 +1057,8 @@ namespace ZALDETIA.AV6010.InstallApp
                 {
                     // The returned value is the number of heartbeat entries collected. Nonzero
                     // means at least one device was heard.
-                    int nRetMacIDStatus = CreateDeviceMACIDCollection(ref collectionOfMACIDs);
-                    if (nRetMacIDStatus != 0)
+                    int nNbrOfMACIDsFound = CreateDeviceMACIDCollection(ref collectionOfMACIDs);
+                    if (nNbrOfMACIDsFound != 0)
                     {
                         // Check all component devices that require an IP address for a match IP address
                         foreach (string strTunnelComponentKey in m_TunnelComponentCollection.Keys)
@@ -1072,10 +1072,10 @@ namespace ZALDETIA.AV6010.InstallApp
                                 // Keys are the MAC IDs reported in heartbeats and values are the
                                 // sender IP addresses, as the removal and report below also treat
                                 // them.
-                                foreach (string strStatusMsgIPAddress in collectionOfMACIDs.Keys)
+                                foreach (string strStatusMsgMACID in collectionOfMACIDs.Keys)
                                 {
-                                    strIPAddress = (string)collectionOfMACIDs[strStatusMsgIPAddress];
-                                    if (hTunnelDevice.TryAssignIPAddressToDevice(strStatusMsgIPAddress, (string)strIPAddress) == true)
+                                    strIPAddress = (string)collectionOfMACIDs[strStatusMsgMACID];
+                                    if (hTunnelDevice.TryAssignIPAddressToDevice(strStatusMsgMACID, (string)strIPAddress) == true)
                                     {
                                         // The first heartbeat that the device accepts wins, so
                                         // each device takes at most one address.
@@ -1160,10 +1160,10 @@ namespace ZALDETIA.AV6010.InstallApp
                             MainForm.addErrorMessage(collectionOfMACIDs.Count.ToString() + " devices found in tunnel not found in parameter file.");
                             strModifiedErrorMsg += "Error: there were " + collectionOfMACIDs.Count + " devices detected in tunnel but not found in XML parameter file." + System.Environment.NewLine + System.Environment.NewLine;
 
-                            foreach (string strTunnelDevice in collectionOfMACIDs.Keys)
+                            foreach (string strMACID in collectionOfMACIDs.Keys)
                             {
-                                string ipAddr = (string)collectionOfMACIDs[strTunnelDevice];
-                                strModifiedErrorMsg += "Device MAC ID '" + strTunnelDevice + "' with IP address of '" + ipAddr + "' was not found in Tunnel's parameter file." + System.Environment.NewLine;
+                                string ipAddr = (string)collectionOfMACIDs[strMACID];
+                                strModifiedErrorMsg += "Device MAC ID '" + strMACID + "' with IP address of '" + ipAddr + "' was not found in Tunnel's parameter file." + System.Environment.NewLine;
                             }
                             strModifiedErrorMsg += System.Environment.NewLine;
                             strModifiedErrorMsg += "The MAC addresses reported in heartbeat messages received on the sync network from the devices listed ";
@@ -1341,10 +1341,10 @@ namespace ZALDETIA.AV6010.InstallApp
                 if (hTunnelComponent.ComponentType == TunnelComponentType.Camera)
                 {
                     Camera hCamera = (Camera)hTunnelComponent;
-                    int nCurFocusStatus = 0;
+                    int nCommStatus = 0;
                     int nPWMStat = 0;
                     string strErr = string.Empty;
-                    int nRetStatus = hCamera.CheckCameraFSMStatus(out nCurFocusStatus, out nPWMStat, out strErr);
+                    int nRetStatus = hCamera.CheckCameraFSMStatus(out nCommStatus, out nPWMStat, out strErr);
 
                     if (nRetStatus != 0)
                     {

@@ -158,8 +158,8 @@ namespace ZALDETIA.AV6010.InstallApp
             }
 
 
-            TunnelStatusMessageCompletedEventArgs e2 = new TunnelStatusMessageCompletedEventArgs(nStatus, strStatusMessage, e, canceled, asyncOp.UserSuppliedState);
-            asyncOp.PostOperationCompleted(OnCompletedDelegate, e2);                            
+            TunnelStatusMessageCompletedEventArgs completedEventArgs = new TunnelStatusMessageCompletedEventArgs(nStatus, strStatusMessage, e, canceled, asyncOp.UserSuppliedState);
+            asyncOp.PostOperationCompleted(OnCompletedDelegate, completedEventArgs);                            
         }
 
 
@@ -252,7 +252,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 {
                     if (udpMyClient.Available > 0)
                     {
-                        int NIindex = 0;
+                        int nulIndex = 0;
                         Byte[] udpMessageReceivedInBytes = udpMyClient.Receive(ref remoteHostIPEndPoint);
                         // Only two packet shapes are parsed: exactly 69 bytes, shown as a range
                         // finder, or at least 191 bytes, shown as a camera; other sizes are
@@ -273,16 +273,16 @@ namespace ZALDETIA.AV6010.InstallApp
                                 // Fields are NUL-padded, so text is cut at the first NUL;
                                 // otherwise the same device would produce keys with trailing
                                 // padding.
-                                NIindex = strMACID.IndexOf('\0');
-                                if (NIindex >= 0) strMACID = strMACID.Remove(NIindex);
+                                nulIndex = strMACID.IndexOf('\0');
+                                if (nulIndex >= 0) strMACID = strMACID.Remove(nulIndex);
 
                                 strIPAddress = Encoding.ASCII.GetString(
                                     udpMessageReceivedInBytes,
                                     19,
                                     15);
 
-                                NIindex = strIPAddress.IndexOf('\0');
-                                if (NIindex >= 0) strIPAddress = strIPAddress.Remove(NIindex);
+                                nulIndex = strIPAddress.IndexOf('\0');
+                                if (nulIndex >= 0) strIPAddress = strIPAddress.Remove(nulIndex);
 
                                 strDeviceScanHeadCameraMsgString = "RangeFinder detected with MAC ID: " + strMACID + " and IP Address of: " + strIPAddress + Environment.NewLine;
                             }
@@ -295,16 +295,16 @@ namespace ZALDETIA.AV6010.InstallApp
                                     60,
                                     18);
 
-                                NIindex = strMACID.IndexOf('\0');
-                                if (NIindex >= 0) strMACID = strMACID.Remove(NIindex);
+                                nulIndex = strMACID.IndexOf('\0');
+                                if (nulIndex >= 0) strMACID = strMACID.Remove(nulIndex);
 
                                 strIPAddress = Encoding.ASCII.GetString(
                                     udpMessageReceivedInBytes,
                                     78,
                                     15);
 
-                                NIindex = strIPAddress.IndexOf('\0');
-                                if (NIindex >= 0) strIPAddress = strIPAddress.Remove(NIindex);
+                                nulIndex = strIPAddress.IndexOf('\0');
+                                if (nulIndex >= 0) strIPAddress = strIPAddress.Remove(nulIndex);
                                 strDeviceScanHeadCameraMsgString = "Camera detected with MAC ID: " + strMACID + " and IP Address of: " + strIPAddress + Environment.NewLine;
                             }
 

@@ -72,7 +72,7 @@ namespace ZALDETIA.AV6010.InstallApp
         {
             // The highest power of x needed in the matrix is 2*order; for order 2 the sums run to
             // x^4.
-            int rowStart = 2 * Order;
+            int maxPower = 2 * Order;
             double XValue2 = 1.0;
             m_bPolyCoeffComputed = false; // Must be recomputed if datapoints are added
             // SumX[0] is the sum of x^0, which is the point count.
@@ -86,7 +86,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 m_arrSumYX[x] = m_arrSumYX[x] + (YValue * XValue2);
             }
             // Powers above the order only feed the x sums, because the y sums stop at x^order.
-            for (int x = Order + 1; x <= rowStart; x++)
+            for (int x = Order + 1; x <= maxPower; x++)
             {
                 XValue2 = XValue2 * XValue;
                 m_arrSumX[x] = m_arrSumX[x] + XValue2; //accumulate the summation of X to increasing exponent
