@@ -748,8 +748,7 @@ namespace ZALDETIA.AV6010.InstallApp
             // check that there is a tunnel on the network
             if (!IsDesktopSimulationMode() && (m_hTunnel.CheckIntraAV6010NetworkConnectionOK() != 0))
             {
-                string strErrMsg = string.Format("Error: Unable to detect a AV6010 sync network connection at: '{0}'.{1}Verify that this PC is connected to the AV6010 sync network.", m_hTunnel.TunnelDHCPServerIPAddr.ToString(), Environment.NewLine);
-                AV6010_ErrorMessageBox(strErrMsg);
+                AV6010_ErrorMessageBox(string.Format("Error: Unable to detect a AV6010 sync network connection at: '{0}'.{1}Verify that this PC is connected to the AV6010 sync network.", m_hTunnel.TunnelDHCPServerIPAddr, Environment.NewLine));
                 this.Close();
                 return;
             }
@@ -885,7 +884,7 @@ namespace ZALDETIA.AV6010.InstallApp
             // The stylesheet and the output HTML are resolved against the current working
             // directory, not ApplicationExecutablesDirectoryPath. TunnelParams.html is overwritten
             // on every call. Both failure cases return -10.
-            string strXSLTFileName = System.Environment.CurrentDirectory.ToString() + "\\defaultss.xslt";
+            string strXSLTFileName = System.Environment.CurrentDirectory + "\\defaultss.xslt";
             
             if (System.IO.File.Exists(strXSLTFileName) == true)
             {
@@ -894,7 +893,7 @@ namespace ZALDETIA.AV6010.InstallApp
                     System.Xml.Xsl.XslCompiledTransform xslTransform = new System.Xml.Xsl.XslCompiledTransform();
                     xslTransform.Load(strXSLTFileName);
 
-                    string strHTMLFileName = System.Environment.CurrentDirectory.ToString() + "\\" + "TunnelParams.html";
+                    string strHTMLFileName = System.Environment.CurrentDirectory + "\\" + "TunnelParams.html";
                     xslTransform.Transform(strXMLParameterFileName, strHTMLFileName);
 
                     webBrowser1.Url = new Uri(strHTMLFileName);

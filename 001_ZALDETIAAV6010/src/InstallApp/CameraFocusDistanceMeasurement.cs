@@ -482,7 +482,7 @@ namespace ZALDETIA.AV6010.InstallApp
         }
 
         /// <summary>
-        /// [Revised 10/14/08] Function to find peak using a parabolic curve fit.
+        /// Function to find peak using a parabolic curve fit.
         /// </summary>
         private int ParabolicFitPeak(double[] XValues, double[] YValues, int nbrOfValidDataPoints, ref double xValueAtPeak)
         {
@@ -536,7 +536,7 @@ namespace ZALDETIA.AV6010.InstallApp
         }
 
         /// <summary>
-        /// [Revised 10/14/08] Function to find peak using a parabolic curve fit.
+        /// Function to find peak using a parabolic curve fit.
         /// </summary>
         private int ParabolicFitPeakEx(double[] XValues, double[] YValues, int nbrOfValidDataPoints, 
                                        ref double xValueAtPeak, ref int nbrOfPointsUsedInFit)
@@ -726,7 +726,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 uint increment = (uFarWorkingDistanceInMils - uNearWorkingDistanceInMils);
                 // Example: a span of 39800 mils gives a border of 1592 and a step of (39800 -
                 // 3184) / 7 = 5230 mils, so the eight points run from 11692 to 48302.
-                uint borderOffset = (uint)(Convert.ToUInt32(increment  * .04));
+                uint borderOffset = Convert.ToUInt32(increment * .04);
                 uint nStepsInGroup = 8; // chosen number is going to trigger program limits
                 uint fsmIncrement = (increment - (2 * borderOffset)) / (nStepsInGroup - 1);
 
@@ -799,7 +799,7 @@ namespace ZALDETIA.AV6010.InstallApp
                                 dStdevs[nFocusMeasureDataItemIndex] = FQT_PacketStabilized.FocusData[0].Stdev;
                                 dFocusDistInMils[nFocusMeasureDataItemIndex] = (double)nCurrentFSMPosition;
                                 nFocusMeasureDataItemIndex++;
-                                FocusDistancePacket.StdevDist.nNum = (int)nFocusMeasureDataItemIndex;
+                                FocusDistancePacket.StdevDist.nNum = nFocusMeasureDataItemIndex;
                             }
                             else
                             {
@@ -1023,7 +1023,7 @@ namespace ZALDETIA.AV6010.InstallApp
                         break;
                     }
 
-                    Array.Copy((Array)e2.m_arrCameraImageData, (Array)FQT_PacketStabilized.ImageData.Image, (int)FQT_PacketStabilized.ImageData.nLen);
+                    Array.Copy(e2.m_arrCameraImageData, FQT_PacketStabilized.ImageData.Image, FQT_PacketStabilized.ImageData.nLen);
                     FocusQualityDLLLayer.FocusQualityDLLLayer.FQT_MeasureSTD(ref FQT_PacketStabilized);
                     focusDataCollection.addDataItem(FocusMeasurementDataCollection.eFocusMeasureDataType.Intensity, 0, 0, nSeekGainLevel, ref FQT_PacketStabilized);
 
@@ -1040,8 +1040,8 @@ namespace ZALDETIA.AV6010.InstallApp
                         else
                         {
                             // A space gray above 150 means the image is too bright, so the gain is
-                            // lowered here, whatever the comment says.
-                            if (avgIntensity > 150) // need more gain
+                            // lowered here.
+                            if (avgIntensity > 150) // too bright: need less gain
                             {
                                 // if changed direction and not done yet, cut-down step size
                                 if ((dir == true) && (init == false))
@@ -1324,7 +1324,7 @@ namespace ZALDETIA.AV6010.InstallApp
                                     dStdevs[nFocusMeasureDataItemIndex] = FocusDistancePacket.StdevDist.Stdev[nFocusMeasureDataItemIndex];
                                     dFocusDistInMils[nFocusMeasureDataItemIndex] = (double)curPosition;
                                     nFocusMeasureDataItemIndex++;
-                                    FocusDistancePacket.StdevDist.nNum = (int)nFocusMeasureDataItemIndex;
+                                    FocusDistancePacket.StdevDist.nNum = nFocusMeasureDataItemIndex;
                                 }
                                 else 
                                 {
@@ -1428,7 +1428,7 @@ namespace ZALDETIA.AV6010.InstallApp
                 focusDataCollection.FinalFocusInInches = dDistanceInInches;
 
                 // save the data item index collection to file.
-                string filename = m_hCamera.ComponentName + "_" + (dHintObjectSizeInInches * 1000.0).ToString() + "_" + m_hCamera.FocusTargetPosition.ToString();
+                string filename = m_hCamera.ComponentName + "_" + (dHintObjectSizeInInches * 1000.0).ToString() + "_" + m_hCamera.FocusTargetPosition;
                 focusDataCollection.saveDataItemsToFile(filename, m_hCamera.Tunnel.LocalDataFileDirectoryPath);
 
                 // force camera back into laser mode

@@ -210,9 +210,7 @@ namespace ZALDETIA.AV6010.InstallApp
             }
             catch (Exception exceptionVar)
             {
-                String sTemp;
-                sTemp = "DoCameraPoseCalculation(...) caught exception." + Environment.NewLine + exceptionVar.ToString();
-                AV6010Install.AV6010_ErrorMessageBox(sTemp);
+                AV6010Install.AV6010_ErrorMessageBox("DoCameraPoseCalculation(...) caught exception." + Environment.NewLine + exceptionVar.ToString());
                 // The exception is also handed to the completed event, where callers read it
                 // through AsyncCompletedEventArgs.Error.
                 e = exceptionVar;
@@ -223,7 +221,7 @@ namespace ZALDETIA.AV6010.InstallApp
             {
                 // The status passed is always 0. The canceled flag is true only when CancelAsync
                 // removed the task ID from userStateLifetime before the calculation returned.
-                this.CompletionMethod(0, e, TaskCancelled((Object)asyncOp.UserSuppliedState), asyncOp);
+                this.CompletionMethod(0, e, TaskCancelled(asyncOp.UserSuppliedState), asyncOp);
             }
         }
 
@@ -238,7 +236,7 @@ namespace ZALDETIA.AV6010.InstallApp
             }
             // Cancellation is checked again on every callback. Once cancelled, no further progress
             // events are posted.
-            hComputeCameraPose.m_bAsyncTaskCancelled = hComputeCameraPose.TaskCancelled((Object)hComputeCameraPose.m_hAsyncOperation.UserSuppliedState);
+            hComputeCameraPose.m_bAsyncTaskCancelled = hComputeCameraPose.TaskCancelled(hComputeCameraPose.m_hAsyncOperation.UserSuppliedState);
             if (!hComputeCameraPose.m_bAsyncTaskCancelled)
             {
                 // Track progress of calculation

@@ -40,11 +40,11 @@ namespace ZALDETIA.AV6010.InstallApp
             {
                 // Values are clamped to the range rather than rejected, so 0.5 becomes 1.0 and 45
                 // becomes 30.0.
-                if (value < (Double)1.0)
-                    value = (Double)1.0;
+                if (value < 1.0)
+                    value = 1.0;
 
-                if (value > (Double)30.0)
-                    value = (Double)30.0;
+                if (value > 30.0)
+                    value = 30.0;
 
                 // The flag is overwritten on every set rather than ORed, so an unchanged value
                 // clears a pending save from an earlier change.
@@ -145,7 +145,7 @@ private Boolean m_bPackageDimensioningEnabled;
             {
                 // An out-of-range factor is reset to 1.0 rather than clamped, so 1.2 becomes 1.0
                 // and not 1.15.
-                if ((value < 0.85) || (value > 1.15))   // harcoded for the moment; +/-0.15; any more tollerance, it should not be used in the script
+                if ((value < 0.85) || (value > 1.15))   // accepted range is 1.0 +/- 0.15; outside it the factor must not be used
                     value = 1.0;      // the old fixed value
 
                 SaveRequired = Math.Abs(value - m_dDimensioningDPIScaleFactor) > 0.0001;

@@ -336,7 +336,7 @@ namespace ZALDETIA.AV6010.InstallApp
         public TunnelDevicePose()
         {
             // Every axis starts at zero.
-            m_dX = m_dY = m_dZ = m_dRoll = m_dPitch = m_dYaw = (double) 0.0f;
+            m_dX = m_dY = m_dZ = m_dRoll = m_dPitch = m_dYaw = 0.0;
         }
 
         public override string ToString()

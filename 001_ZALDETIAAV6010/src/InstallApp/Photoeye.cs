@@ -139,7 +139,7 @@ namespace ZALDETIA.AV6010.InstallApp
             base.initialize();
 
             // Initialization reads values from the XML file rather than writing the defaults.
-            UpdateTunnelParameters((bool)true);
+            UpdateTunnelParameters(true);
             return 0;
         }
 

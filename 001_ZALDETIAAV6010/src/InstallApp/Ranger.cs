@@ -507,7 +507,7 @@ namespace ZALDETIA.AV6010.InstallApp
         /// </summary>
         public override bool TryAssignIPAddressToDevice(string strMACID, string strIPAddr)
         {
-            byte[] byteMACID = new byte[6];
+            byte[] byteMACID = new byte[m_nMACIDSizeInBytes];
             ConvertMACIDStringToByteArray(strMACID, ref byteMACID);
 
             bool bRetVal = true;
@@ -560,11 +560,10 @@ namespace ZALDETIA.AV6010.InstallApp
             ConvertDevicePoseToSensorPose(m_DevicePose, devicePose);
 
             TunnelDevice.ConvertDevicePoseFromUserUnitsToInches(devicePose, devicePose);
-            string poseStr = String.Format(
+            dataStr += String.Format(
                 "{0:F2}, {1:F2}, {2:F2}, {3:F2}, {4:F2}, {5:F2}", 
                 devicePose.m_dX, devicePose.m_dY, devicePose.m_dZ,
                 devicePose.m_dRoll, devicePose.m_dPitch, devicePose.m_dYaw);
-            dataStr += poseStr;
             dataStr +=  "\r\n";
 
             return dataStr;

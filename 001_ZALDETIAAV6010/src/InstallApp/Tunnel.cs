@@ -1075,7 +1075,7 @@ namespace ZALDETIA.AV6010.InstallApp
                                 foreach (string strStatusMsgMACID in collectionOfMACIDs.Keys)
                                 {
                                     strIPAddress = (string)collectionOfMACIDs[strStatusMsgMACID];
-                                    if (hTunnelDevice.TryAssignIPAddressToDevice(strStatusMsgMACID, (string)strIPAddress) == true)
+                                    if (hTunnelDevice.TryAssignIPAddressToDevice(strStatusMsgMACID, strIPAddress) == true)
                                     {
                                         // The first heartbeat that the device accepts wins, so
                                         // each device takes at most one address.

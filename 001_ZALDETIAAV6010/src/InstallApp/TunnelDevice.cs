@@ -426,8 +426,7 @@ namespace ZALDETIA.AV6010.InstallApp
         public virtual TunnelDevicePose getDevicePose()
         {
             // Returns a copy, so callers cannot change this device's pose through the result.
-            TunnelDevicePose thePose = new TunnelDevicePose(this.m_DevicePose);
-            return thePose;
+            return new TunnelDevicePose(this.m_DevicePose);
         }
 
         public static void ConvertDevicePoseFromUserUnitsToInches(
