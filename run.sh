@@ -10,13 +10,13 @@ export MONO_IOMAP=all
 export CAMERA_TARGET_DISTANCE_FILE
 case "$1" in
 install)
-    EXE=001_ZALDETIAAV6010/src/bin/Debug/AV6010Install.exe
+    EXE=ZALDETIAAV6010/src/bin/Debug/AV6010Install.exe
     # The tunnel's address is a setting of the program: point it at this machine.
     sed -i '/name="TunnelIPAddress"/,/<\/value>/s#<value>.*</value>#<value>127.0.0.1</value>#' "$EXE.config"
     mono "$EXE" &
     exec /usr/bin/python3 stubs/tunnel/tunnel_standin.py "${2:-ranger_tunnel}" ;;
 viewer)
-    exec mono 002_CameraImageViewer/src/bin/Debug/CameraImageViewer.exe ;;
+    exec mono CameraImageViewer/src/bin/Debug/CameraImageViewer.exe ;;
 *)
     sed -n '2,6p' "$0"; exit 2 ;;
 esac
