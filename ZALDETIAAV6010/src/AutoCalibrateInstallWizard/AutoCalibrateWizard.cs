@@ -377,13 +377,13 @@ namespace ZALDETIA.AV6010.AutoCalibrateInstallWizard
                 secondBoxCaptureProgressBar.Value = 0;
             }
 
-            TunnelDataCaptureEx.TunnelDataCaptureInputParams aTDCin = new TunnelDataCaptureEx.TunnelDataCaptureInputParams();
+            TunnelDataCaptureEx.TunnelDataCaptureInputParams tunnelDataCaptureInputParams = new TunnelDataCaptureEx.TunnelDataCaptureInputParams();
 
-            aTDCin.m_hTunnel = m_hTunnel;                   //Tunnel object, passed in constructor
-            aTDCin.m_hRanger = this.getRanger;                    //Ranger object, passed in constructor
-            aTDCin.m_strImageDirectoryPath = this.ImageDirectoryPathName;
+            tunnelDataCaptureInputParams.m_hTunnel = m_hTunnel;                   //Tunnel object, passed in constructor
+            tunnelDataCaptureInputParams.m_hRanger = this.getRanger;                    //Ranger object, passed in constructor
+            tunnelDataCaptureInputParams.m_strImageDirectoryPath = this.ImageDirectoryPathName;
 
-            m_tunnelDataCapture = new TunnelDataCaptureEx(aTDCin);
+            m_tunnelDataCapture = new TunnelDataCaptureEx(tunnelDataCaptureInputParams);
             m_tunnelDataCapture.TunnelDataCaptureCompleted += new TunnelDataCaptureEx.TunnelDataCaputeCompletedEventHandler(this.TunnelDataCaptureCompleted);
             m_tunnelDataCapture.TunnelDataCaptureProgressChange +=new TunnelDataCaptureEx.TunnelDataCaptureProgressChangeEventHandler(TunnelProgressChange);
            
