@@ -23,8 +23,9 @@ Public Class CameraIPAddrPrompt
             Exit Sub
         End Try
 
-        ' Checks the raw text prefix, after Parse has already rejected malformed input.
-        If (Me.txtIPAddress.Text.IndexOf("192.168.0") <> 0) Then
+        ' Parse also takes short forms such as 192.168.0 and octets with leading zeros, so the prefix
+        ' test ends with the dot.
+        If (Me.txtIPAddress.Text.IndexOf("192.168.0.") <> 0) Then
             MessageBox.Show("Error: Invalid IP Address range, address must be in the range '192.168.0.xxx'.")
             Exit Sub
         End If
