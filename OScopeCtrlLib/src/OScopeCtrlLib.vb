@@ -32,6 +32,8 @@ Public Class OScopeCtrlLib
     Public Sub Initialize(ByVal nImageSizeInBytes As Integer)
         ' initialize the scope control
         m_nImageSizeInBytes = nImageSizeInBytes
+        OScopeControl1.m_bZoomEnabled = 0
+        txtHorzStart.Text = "0"
         txtHorzEnd.Text = (m_nImageSizeInBytes - 1)
         SetXLabels()
         OScopeControl1.Initialize(m_nImageSizeInBytes)
@@ -55,6 +57,7 @@ Public Class OScopeCtrlLib
             txtHorzStart.Text = "0"
             txtHorzEnd.Text = m_nImageSizeInBytes - 1
         End If
+        ZoomScaleDlg.Dispose()
         txtVertStart.Text = "0"
         txtVertEnd.Text = "255"
         SetXLabels()
