@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports CameraImageViewer
@@ -131,6 +132,28 @@ Public Class ViewerTests
             Assert.Equal(Color.Lime.ToArgb(), bmp.GetPixel(150, 0).ToArgb())
             Assert.NotEqual(Color.Lime.ToArgb(), bmp.GetPixel(150, 100).ToArgb())
         End Using
+    End Sub
+
+    ' The camera prompt keeps a full 192.168.0.x address; the short form 192.168.0 gets an error
+    ' box (closed here by a timer) and the default stays.
+    <Fact>
+    Public Sub CameraPromptTakesOnlyAFullAddressIn192_168_0()
+        ' The entry, the address kept and the error boxes shown.
+        For Each c As Object() In New Object()() {New Object() {"192.168.0", "192.168.0.50", 1}, New Object() {"192.168.0.60", "192.168.0.60", 0}}
+            Using prompt As New CameraIPAddrPrompt("192.168.0.50"), closer As New Timer With {.Interval = 300}
+                Dim boxes As Integer = 0
+                AddHandler closer.Tick, Sub()
+                                            For Each open As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                                If open IsNot prompt Then boxes += 1 : open.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                Find(prompt, "txtIPAddress").Text = c(0)
+                Run(prompt, "btnOK_Click", Nothing, EventArgs.Empty)
+                Assert.Equal(c(1), prompt.CameraIPAddress)
+                Assert.Equal(c(2), boxes)
+            End Using
+        Next
     End Sub
 
     ' Calibrate moves focus to far working distance - box height / cos(angle).
