@@ -1063,6 +1063,7 @@ Public Class frmImageViewer
         frmGatherData = New ImageGatherDataForm()
 
         If (frmGatherData.ShowDialog() <> DialogResult.OK) Then
+            frmGatherData.Dispose()
             Return
         End If
 
@@ -1078,6 +1079,7 @@ Public Class frmImageViewer
         nStartFocusPositionVal = Convert.ToUInt32(frmGatherData.m_dStartFocusPositionInInches * 1000.0#)
         nFinishFocusPositionVal = Convert.ToUInt32(frmGatherData.m_dFinishFocusPositionInInches * 1000.0#)
         nFocusStepSize = Convert.ToUInt32(frmGatherData.m_dFocusStepSizeInInches * 1000.0#)
+        frmGatherData.Dispose()
 
         nNextLikelyFocusVal = nStartFocusPositionVal
 
