@@ -1112,6 +1112,7 @@ namespace ZALDETIA.AV6010.InstallApp
         {
             AboutAppForm about = new AboutAppForm();
             about.ShowDialog();
+            about.Dispose();
         }
 
         private void exitToolStripMenuItem_Click(object sender, EventArgs e)

@@ -1708,6 +1708,7 @@ namespace ZALDETIA.AV6010.InstallApp
                         IAsyncResult asyncResult = paramSaveDelMethod.BeginInvoke(m_hTunnel.strLocalXMLParameterFileWithPath, strTunelXMLParamFilePath, new AsyncCallback(FTPPutXMLFileCompletedCallback), null);
 
                         paramSaveForm.ShowDialog();
+                        paramSaveForm.Dispose();
                         paramSaveForm = null;
 
                         // The callback writes the status before closing the form, so the value is
