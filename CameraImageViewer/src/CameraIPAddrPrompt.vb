@@ -17,7 +17,7 @@ Public Class CameraIPAddrPrompt
         End If
 
         Try
-            Dim IPAddr As IPAddress = IPAddress.Parse(Me.txtIPAddress.Text)
+            IPAddress.Parse(Me.txtIPAddress.Text)
         Catch ex As Exception
             MessageBox.Show("Error: Invalid IP Address format entered, address must be of the form '192.168.0.xxx'.")
             Exit Sub
