@@ -780,14 +780,14 @@ Public Class frmImageViewer
 
     ''' <summary>
     ''' Turning illumination on also reloads the refresh countdown to 5000 / 150 = 33 ticks, about 5
-    ''' s. Nothing happens when the handle cannot be opened.
+    ''' s, even when the handle cannot be opened, so the next try comes 5 s later.
     ''' </summary>
     Private Sub SetIlluminationState(ByVal bOnState As Boolean)
+        If (bOnState = True) Then m_nCtlTimerTicksToIlluminationRefresh = Convert.ToUInt32(5000.0# / ctlDataRxTimer.Interval)
         If (OpenCameraInterface()) Then
             Dim illuminationMode As Integer = 0
             If (bOnState = True) Then
                 illuminationMode = 1
-                m_nCtlTimerTicksToIlluminationRefresh = Convert.ToUInt32(5000.0# / ctlDataRxTimer.Interval)
             End If
 
             ZALDETIA_iMX31InterfaceLib.SetCameraIlluminationMode(m_hCameraInterface, illuminationMode)
@@ -1035,7 +1035,7 @@ Public Class frmImageViewer
                 m_nNoImageDataRxCount += 1
             End If
 
-            ' Only SetIlluminationState(True) with an open handle reloads this count.
+            ' SetIlluminationState(True) reloads this count, so it never goes below 0.
             m_nCtlTimerTicksToIlluminationRefresh -= 1
             If (m_nCtlTimerTicksToIlluminationRefresh = 0) Then
                 SetIlluminationState(True)

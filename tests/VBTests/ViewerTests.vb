@@ -156,6 +156,22 @@ Public Class ViewerTests
         Next
     End Sub
 
+    ' While listening with no camera handle (the stand-in refuses a missing local address), the
+    ' illumination countdown is reloaded at 0 and the data timer keeps ticking.
+    <Fact>
+    Public Sub DataTimerKeepsTickingWithoutACameraHandle()
+        Using form As New frmImageViewer()
+            Dim field As Func(Of String, FieldInfo) = Function(n) GetType(frmImageViewer).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance)
+            form.m_bListenEnabled = True
+            field("m_strLocalIPAddr").SetValue(form, Nothing)
+            field("m_nCtlTimerTicksToIlluminationRefresh").SetValue(form, 1UI)
+            For tick As Integer = 1 To 3
+                Run(form, "ctlDataRxTimer_Tick", Nothing, EventArgs.Empty)
+            Next
+            Assert.Equal(31UI, field("m_nCtlTimerTicksToIlluminationRefresh").GetValue(form))
+        End Using
+    End Sub
+
     ' Calibrate moves focus to far working distance - box height / cos(angle).
     <Fact>
     Public Sub CalibrateSetsFocusFromBoxHeightAndAngle()
