@@ -49,6 +49,9 @@ namespace CSharpTests
                     else first.getLightCurtain.DistanceToPhotoeyeInUserUnits = 7.25;
                     double belt = first.getConveyor.ConveyorBeltWidthInInches;
                     first.getConveyor.ConveyorBeltWidthInInches = belt + 1;
+                    // Setting a value to what it is keeps the belt width's pending save.
+                    first.getConveyor.TachometerNamePlateResolutionInCountsPerInch = first.getConveyor.TachometerNamePlateResolutionInCountsPerInch;
+                    Assert.True(first.getConveyor.SaveRequired);
                     first.getPhotoeye.PhotoeyeDebounceDistanceInUserUnits = 0.75;
                     Camera cam1 = (Camera)first.TunnelComponentCollection[cameras[0].Attributes["Name"].Value];
                     TunnelDevicePose pose = cam1.getDevicePose();

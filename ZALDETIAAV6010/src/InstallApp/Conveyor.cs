@@ -46,9 +46,9 @@ namespace ZALDETIA.AV6010.InstallApp
                 if (value > 30.0)
                     value = 30.0;
 
-                // The flag is overwritten on every set rather than ORed, so an unchanged value
-                // clears a pending save from an earlier change.
-                SaveRequired = !(value == m_dTachNamePlateResolutionCountsPerInch);
+                // The flag is ORed, so an unchanged value keeps a pending save from an earlier
+                // change.
+                SaveRequired |= !(value == m_dTachNamePlateResolutionCountsPerInch);
 
                 m_dTachNamePlateResolutionCountsPerInch = value;
             }
@@ -66,9 +66,8 @@ namespace ZALDETIA.AV6010.InstallApp
                     value = 2.0;
 
                 // A tolerance of 0.0001 keeps rounding noise from a text round trip from counting
-                // as a change; like the other setters, this assignment replaces any earlier
-                // pending flag.
-                SaveRequired = Math.Abs(value-m_dScaleFactor) > 0.0001;
+                // as a change; like the other setters, this keeps any earlier pending flag.
+                SaveRequired |= Math.Abs(value-m_dScaleFactor) > 0.0001;
 
                 m_dScaleFactor = value;
             }
@@ -126,8 +125,8 @@ namespace ZALDETIA.AV6010.InstallApp
                     value = m_dMaximumConveyorWidthInInches;
 
                 // The comparison uses the clamped value, so setting 50 on a belt that is already
-                // 40 inches leaves the save flag false.
-                SaveRequired = Math.Abs(value - m_dBeltWidthInInches) > 0.0001;
+                // 40 inches does not set the save flag.
+                SaveRequired |= Math.Abs(value - m_dBeltWidthInInches) > 0.0001;
 
                 m_dBeltWidthInInches = value;
             }
@@ -148,7 +147,7 @@ private Boolean m_bPackageDimensioningEnabled;
                 if ((value < 0.85) || (value > 1.15))   // accepted range is 1.0 +/- 0.15; outside it the factor must not be used
                     value = 1.0;      // the old fixed value
 
-                SaveRequired = Math.Abs(value - m_dDimensioningDPIScaleFactor) > 0.0001;
+                SaveRequired |= Math.Abs(value - m_dDimensioningDPIScaleFactor) > 0.0001;
 
                 m_dDimensioningDPIScaleFactor = value;
             }
